@@ -208,7 +208,7 @@ Friend Class clsAddisonTransformer
         If OPIsInvalid = False Then
             ' The marker is matched case-sensitively in the booking text of any row and excludes
             ' the whole OP.
-            If AddisonOP.OPRows.Count(Function(e) e.Buchungstext.Contains("#AS")) > 0 Then
+            If AddisonOP.OPRows.Where(Function(e) e.Buchungstext.Contains("#AS")).Count() > 0 Then
                 OPIsInvalid = True
                 SetInvalid(AddisonOP, -1, "OP per Kenner #AS ausgeschlossen", False)
                 AddisonOP.IsValid = False

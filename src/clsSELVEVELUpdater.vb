@@ -882,7 +882,7 @@ Friend Class clsSELVEVELUpdater
             For Each Row As DataRow In Table.Rows
                 Row("UseDatevFields") = "false"
                 Row("DatevFieldName") = ""
-                Row("DatevFieldUseMode") = FilterUseType.NotDefined
+                Row("DatevFieldUseMode") = clsDatevDebtors.DatevFieldUseMode.None
                 Row("DatevFieldOperator") = "nicht ausgewählt"
                 Row("DatevFieldValue") = ""
 
@@ -892,7 +892,7 @@ Friend Class clsSELVEVELUpdater
                 If CBool(Row("ExcludeInfoInhalt10")) = True Then
                     Row("UseDatevFields") = "true"
                     Row("DatevFieldName") = "InfoInhalt10"
-                    Row("DatevFieldUseMode") = FilterUseType.Exclude
+                    Row("DatevFieldUseMode") = clsDatevDebtors.DatevFieldUseMode.Exclude
                     Row("DatevFieldOperator") = "gleich"
                     Row("DatevFieldValue") = "10"
                 End If
@@ -900,7 +900,7 @@ Friend Class clsSELVEVELUpdater
                 If CBool(Row("ExcludeAccountAnsprechpKund")) = True Then
                     Row("UseDatevFields") = "true"
                     Row("DatevFieldName") = "AnsprechpKund"
-                    Row("DatevFieldUseMode") = FilterUseType.Exclude
+                    Row("DatevFieldUseMode") = clsDatevDebtors.DatevFieldUseMode.Exclude
                     Row("DatevFieldOperator") = "gleich"
                     Row("DatevFieldValue") = "P"
                 End If

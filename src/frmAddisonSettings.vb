@@ -331,7 +331,7 @@ Friend Class frmAddisonSettings
 
             Dim Control As Control = DirectCast(sender, Control)
 
-            Dim ValidateResult As dekodiUniversal.ValidateResult = Me._AddisonSettings.Validate(Control, Me._ErrorProvider, True)
+            Dim ValidateResult As clsSELVEVELBase.ValidateResult = Me._AddisonSettings.Validate(Control, Me._ErrorProvider, True)
             ' A MessageID of -1 is the only result counted as valid. Any other ID makes this
             ' return False.
             If (ValidateResult.MessageID <> -1) Then

@@ -131,7 +131,7 @@ Friend Class frmDatevOPNotSellable
         ' The Excel export runs only outside ASP mode. In ASP mode a message is shown instead.
         If _DatevNotSellableOps.Parent.Parent.Parent.GeneralSettings.ASPMode = False Then
             Try
-                DataGridViewToExcel(Me.DataGridview1, True)
+                clsUniversal.DataGridViewToExcel(Me.DataGridview1, True)
             Catch ex As Exception
                 _Messenger.Message(79).Show(ex.Message & vbNewLine & ex.StackTrace)
             End Try

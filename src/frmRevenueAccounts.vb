@@ -154,7 +154,7 @@ Friend Class frmRevenueAccounts
         End If
         If doValidate Then
             ' The parentheses pass the cell by value. A failed rule keeps focus in the cell.
-            If _RevenueAccounts.Validate((currentCell), True).MessageID <> ValdiationMessages.eNone Then e.Cancel = True
+            If _RevenueAccounts.Validate((currentCell), True).MessageID <> -1 Then e.Cancel = True
         End If
     End Sub
 
