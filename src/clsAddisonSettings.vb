@@ -139,6 +139,7 @@ Friend Class clsAddisonSettings
                 Case "DatevFieldUseMode"
                 Case "DatevFieldOperator"
                 Case "DatevFieldValue"
+                Case "FinancialYearBeginDay", "FinancialYearBeginMonth", "DatevOPDataCategoryID", "DatevOPDataFormatVersion", "DatevDebtorsCategoryID", "DatevDebtorsFormatVersion", "DatevDataPath"
                 '------------------------------------------
                 Case "AddisonImportFolder"
                 Case "DebtorsNoCircleStart"

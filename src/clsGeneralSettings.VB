@@ -180,6 +180,8 @@ Friend Class clsGeneralSettings
                     End If
                 End If
 
+            Case "ASPMode", "ActivateASPModeFromStart", "MaximumAttempts"
+
             Case Else
                 Throw New ArgumentException("Feld " & FieldName & " nicht bekannt!")
         End Select

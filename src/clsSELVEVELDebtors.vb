@@ -1698,7 +1698,7 @@ Friend Class clsSELVEVELDebtors
       Case "ID", "KtoNr", "Name", "Name2", "Strasse", "PLZ", "Ort", "Land", "UStIdentNo", "LastExportDate",
            "Description", "Reworked", "IsNew", "IsChanged", "SELVEVELObligoNrChanged", "NameChanged", "Name2Changed",
            "StrasseChanged", "PLZChanged", "OrtChanged", "LandChanged", "UstIdentNoChanged", "NettoTageChanged",
-           "LimitWunschChanged", "KeepInView"
+           "LimitWunschChanged", "KeepInView", "KtoNrChanged"
       ' dummy branch to make sure all columns are tried to be handled
       Case "SELVEVELObligoNr"
 
