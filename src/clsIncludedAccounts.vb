@@ -397,9 +397,7 @@ Friend Class clsIncludedAccounts
                         OblNr = Convert.ToInt32(Value.Trim)
 
                         If OblNr > 0 Then
-                            Dim oView As DataView = (From drSELVEVELObligo In _Session.DataSet.tabSELVEVELObligos
-                                                     Where drSELVEVELObligo.SELVEVELObligoNr = OblNr
-                                                     ).AsDataView
+                            Dim oView As DataView = New DataView(_Session.DataSet.tabSELVEVELObligos, "SELVEVELObligoNr=" & OblNr.ToString, "", DataViewRowState.CurrentRows)
 
                             If Not oView Is Nothing Then
                                 If oView.Count = 1 Then
