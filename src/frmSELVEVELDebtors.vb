@@ -214,6 +214,7 @@ Friend Class frmSELVEVELDebtors
                     .Columns("UstIdentNoChanged").Visible = False
                     .Columns("NettoTageChanged").Visible = False
                     .Columns("LimitWunschChanged").Visible = False
+                    .Columns("KtoNrChanged").Visible = False
 
                     .Columns("KeepInView").Visible = False
 
