@@ -1,0 +1,181 @@
+Imports SELVEVEL
+
+''' <summary>
+''' The main window's start and commands: licence refusal at start, mandates, Addison import.
+''' </summary>
+Public Class MainTests
+
+    ''' <summary>
+    ''' The main window with its modal dialogs recorded instead of shown.
+    ''' </summary>
+    Friend Class TestMain
+        Inherits frmMain
+
+        Friend ReadOnly Dialogs As New List(Of String)
+
+        Protected Friend Overrides Sub ShowDialogForm(Dialog As Form)
+            Dialogs.Add(Dialog.Name)
+            Dialog.Dispose()
+        End Sub
+
+    End Class
+
+    <Fact>
+    Public Sub StartShowsLicenceDialogAndEndsWhenLicenceIsRefused()
+        Using env As New TestEnvironment(MsgBoxResult.Ok)
+            Using Main As New TestMain()
+                Assert.False(Main.StartProgram())
+                Assert.Equal({"dlgLicenceInfo"}, Main.Dialogs)
+                Assert.Equal(906, dekodiUniversal.Messenger.LastMessageID)
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MandatesAreCreatedSwitchedAndDeleted()
+        Using env As New TestEnvironment()
+            Using Main As New TestMain()
+                Main.Converter = env.NewConverter()
+                Dim MandateList As dtsSELVEVELBase.tabMandateListDataTable = Main.Converter.DataSet.tabMandateList
+
+                Assert.True(Main.NewMandate(1, "Datev GmbH"))
+                Assert.True(Main.NewMandate(2, "Addison AG"))
+                Assert.Equal(2, MandateList.Count)
+                Assert.Equal("Addison AG", Main.Converter.Session.MandateSettings.MandateSettingsRow.MandateName)
+
+                Dim FirstID As Integer = MandateList.First(Function(m) m.MandateNo = 1).MandateID
+                Assert.True(Main.OpenMandate(FirstID))
+                Assert.Equal(FirstID, Main.Converter.Session.MandateID)
+                Assert.Equal("SELVEVEL - Datev GmbH (1)", Main.Text)
+                Assert.NotNull(Main.Tree.GetNode("frmInfo"))
+
+                Assert.True(Main.DeleteMandate())
+                Assert.Null(Main.Converter.Session)
+                Assert.Equal(1, MandateList.Count)
+                Assert.False(File.Exists(Path.Combine(env.DataPath, FirstID.ToString & ".XML")))
+                Assert.Equal(0, Main.Tree.Nodes.Count)
+
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MandateCommandsStopAtLimitLockAndDeclinedDelete()
+        Using env As New TestEnvironment()
+            Using Main As New TestMain()
+                Main.Converter = env.NewConverter()
+                Main.Converter.GeneralSettings.GeneralSettingsRow.MaximumAttempts = 2
+                Main.NewMandate(1, "Eins")
+                Main.NewMandate(2, "Zwei")
+
+                Assert.False(Main.NewMandate(3, "Drei"))
+                Assert.Equal(909, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(2, Main.Converter.DataSet.tabMandateList.Count)
+
+                dekodiUniversal.Messenger.AutoAnswer = MsgBoxResult.No
+                Assert.False(Main.DeleteMandate())
+                Assert.NotNull(Main.Converter.Session)
+                dekodiUniversal.Messenger.AutoAnswer = MsgBoxResult.Yes
+
+                Dim FirstID As Integer = Main.Converter.DataSet.tabMandateList.First(Function(m) m.MandateNo = 1).MandateID
+                Using Other As clsSELVEVELBase = env.NewConverter()
+                    Other.OpenMandate(FirstID)
+                    Assert.False(Main.OpenMandate(FirstID))
+                    Assert.Equal(910, dekodiUniversal.Messenger.LastMessageID)
+                    Assert.Null(Main.Converter.Session)
+                End Using
+
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An Addison mandate with an obligo, reading from the import folder, and its OP file.
+    ''' </summary>
+    Private Function NewAddisonMain(env As TestEnvironment) As TestMain
+        Dim Main As New TestMain()
+        Main.Converter = env.NewConverter()
+        Main.NewMandate(7, "Addison AG")
+
+        Dim ImportFolder As String = Directory.CreateDirectory(Path.Combine(env.DataPath, "Import")).FullName
+        Dim ExportFolder As String = Directory.CreateDirectory(Path.Combine(env.DataPath, "Export")).FullName
+        Dim Session As clsSELVEVELSession = Main.Converter.Session
+        With Session.MandateSettings.MandateSettingsRow
+            .BookkeepingSystemID = 1
+            .AddisonImportFolder = ImportFolder
+            .SELVEVELExportFolder = ExportFolder
+            .AcceptChanges()
+        End With
+        Dim Obligo As dtsSELVEVELSession.tabSELVEVELObligosRow = Session.DataSet.tabSELVEVELObligos.NewtabSELVEVELObligosRow
+        Obligo.SELVEVELObligoNr = 4711
+        Obligo.CurrencyCode = "EUR"
+        Obligo.SELVEVELCompanyName = "Addison AG"
+        Obligo.OpExportBalancesTransitAccount = 0
+        Obligo.OPFrom = New Date(1900, 1, 1)
+        Obligo.OPTo = New Date(2099, 12, 31)
+        Session.DataSet.tabSELVEVELObligos.AddtabSELVEVELObligosRow(Obligo)
+        Session.DataSet.AcceptChanges()
+
+        File.WriteAllLines(Path.Combine(ImportFolder, "OPExport.csv"), {
+            "Belegdatum;Belegnummer 1;Konto;Gegenkonto;Betrag;Buchungstext;Währungsschlüssel;Währungskurs;Währungsbetrag;Fälligkeitsdatum",
+            "2026-11-02;RE1001;10001;8400;119;Rechnung 1001;EUR;0;0;2026-12-02",
+            "2026-11-05;RE1002;10002;8400;238;Rechnung 1002;EUR;0;0;2026-12-05"},
+            System.Text.Encoding.GetEncoding(1252))
+        Return Main
+    End Function
+
+    <Fact>
+    Public Sub AddisonImportReadsTransformsShowsStatusAndSaves()
+        Using env As New TestEnvironment()
+            Dim MandateID As Integer
+            Using Main As TestMain = NewAddisonMain(env)
+                Dim Data As dtsSELVEVELSession = Main.Converter.Session.DataSet
+                MandateID = Main.Converter.Session.MandateID
+
+                Assert.True(Main.Import())
+                Assert.Equal(674, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(2, Data.tabAddisonOP.Count)
+                Assert.Equal(2, Data.tabDFBOPs.Count + Data.tabNotSellableAddisonOps.Count)
+                Assert.Equal({"dlgDataStatus"}, Main.Dialogs)
+                Main.CloseProgram()
+            End Using
+
+            Using Converter As clsSELVEVELBase = env.NewConverter()
+                Converter.OpenMandate(MandateID)
+                Assert.Equal(2, Converter.Session.DataSet.tabAddisonOP.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddisonImportStopsWithoutFileObligosOrConfirmation()
+        Using env As New TestEnvironment()
+            Using Main As TestMain = NewAddisonMain(env)
+                Dim Session As clsSELVEVELSession = Main.Converter.Session
+                Assert.True(Main.Import())
+                Main.Dialogs.Clear()
+
+                dekodiUniversal.Messenger.AutoAnswer = MsgBoxResult.No
+                Assert.False(Main.Import())
+                Assert.Equal(674, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(2, Session.DataSet.tabAddisonOP.Count)
+                dekodiUniversal.Messenger.AutoAnswer = MsgBoxResult.Yes
+
+                File.Delete(Path.Combine(Session.MandateSettings.MandateSettingsRow.AddisonImportFolder, "OPExport.csv"))
+                Assert.False(Main.Import())
+                Assert.Equal(914, dekodiUniversal.Messenger.LastMessageID)
+
+                Session.DataSet.tabSELVEVELObligos.Clear()
+                Assert.False(Main.Import())
+                Assert.Equal(782, dekodiUniversal.Messenger.LastMessageID)
+
+                Assert.Empty(Main.Dialogs)
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+End Class
