@@ -748,9 +748,9 @@ Friend Class clsSELVEVELDebtors
       For Each RowToMove As dtsSELVEVELSession.tabSELVEVELDebtorsRow In DeletedSELVEVELDebtors
         Dim AccountExists As Boolean = False
         Select Case _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID
-          Case BusinessLogicBaseClass.eBookkeepingSystemID.DATEV
+          Case clsSELVEVELBase.BookkeepingSystemsID.DATEV
             AccountExists = _Session.Datev.DatevDebtors.DoesDebtorExist(RowToMove.KtoNr)
-          Case BusinessLogicBaseClass.eBookkeepingSystemID.ADDISON
+          Case clsSELVEVELBase.BookkeepingSystemsID.ADDISON
             AccountExists = _Session.Addison.AddisonDebtors.DoesDebtorExist(RowToMove.KtoNr)
         End Select
         If AccountExists Then
@@ -801,11 +801,11 @@ Friend Class clsSELVEVELDebtors
     ' DATEV names include the mandate number and ADDISON names do not. Both carry the day as
     ' ddMMyyyy, so a second export on the same day replaces the file. Any other bookkeeping system
     ' leaves the name empty.
-    If _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = BusinessLogicBaseClass.eBookkeepingSystemID.DATEV Then
+    If _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = clsSELVEVELBase.BookkeepingSystemsID.DATEV Then
       DebtorsFileName = ExportDirectory & "\Debitoren_" & _Session.MandateSettings.MandateSettingsRow.MandateNo.ToString & "_" & Format(Now, "ddMMyyyy") & ".txt"
     End If
 
-    If _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = BusinessLogicBaseClass.eBookkeepingSystemID.ADDISON Then
+    If _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = clsSELVEVELBase.BookkeepingSystemsID.ADDISON Then
       DebtorsFileName = ExportDirectory & "\Debitoren_" & Format(Now, "ddMMyyyy") & ".txt"
     End If
 
@@ -821,9 +821,9 @@ Friend Class clsSELVEVELDebtors
 
     If Now > F115Format Then
       Select Case _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID
-        Case BusinessLogicBaseClass.eBookkeepingSystemID.DATEV
+        Case clsSELVEVELBase.BookkeepingSystemsID.DATEV
           retValue = WriteDebtorsSubCSV_F415(DebtorsFileName)
-        Case BusinessLogicBaseClass.eBookkeepingSystemID.ADDISON
+        Case clsSELVEVELBase.BookkeepingSystemsID.ADDISON
           retValue = WriteDebtorsSubCSV_F425(DebtorsFileName)
       End Select
     End If
@@ -1738,8 +1738,8 @@ Friend Class clsSELVEVELDebtors
       Case "NettoTage"
         ' NettoTage is checked only for ADDISON with maturity factoring; otherwise any value
         ' passes.
-        If _SELVEVEL.Parent.MandateSettings.MandateSettingsRow.BookkeepingSystemID = BusinessLogicBaseClass.eBookkeepingSystemID.ADDISON And
-           _SELVEVEL.Parent.MandateSettings.MandateSettingsRow.SELVEVELFactoringTypeID = BusinessLogicBaseClass.eSELVEVELFactoringType.MaturityFactoring Then
+        If _SELVEVEL.Parent.MandateSettings.MandateSettingsRow.BookkeepingSystemID = clsSELVEVELBase.BookkeepingSystemsID.ADDISON And
+           _SELVEVEL.Parent.MandateSettings.MandateSettingsRow.SELVEVELFactoringTypeID = clsSELVEVELBase.SELVEVELFactoringyTypeID.Comfort Then
 
           If Not _NettoTageValidator.Validate(Value) Then
             ErrorMessageID = _NettoTageValidator.InValidateMessage

@@ -110,11 +110,11 @@ Friend Class frmInfo
             ' Konditionenbeitrag hides the balancing group and moves the debtor group up into its
             ' place. Lastschriftinkasso stacks balancing at 324 and debtors at 475. Any other type
             ' keeps the positions and visibility already set.
-            If _Session.MandateSettings.MandateSettingsRow.SELVEVELFactoringTypeID = SELVEVELFactoringType.Konditionenbeitrag Then
+            If _Session.MandateSettings.MandateSettingsRow.SELVEVELFactoringTypeID = clsSELVEVELBase.SELVEVELFactoringyTypeID.Cooperative Then
                 GroupBoxOPExportBalance.Visible = False
                 GroupBoxDebtorInfo.Top = 324
             End If
-            If _Session.MandateSettings.MandateSettingsRow.SELVEVELFactoringTypeID = SELVEVELFactoringType.Lastschriftinkasso Then
+            If _Session.MandateSettings.MandateSettingsRow.SELVEVELFactoringTypeID = clsSELVEVELBase.SELVEVELFactoringyTypeID.Comfort Then
                 GroupBoxOPExportBalance.Visible = True
                 GroupBoxOPExportBalance.Top = 324
                 GroupBoxDebtorInfo.Top = 475
