@@ -124,10 +124,10 @@ Friend Class clsSELVEVELBase
 
         _GeneralSettings = New clsGeneralSettings(Me)
 
+        _Licence = New clsLicencing(Me)
+
         _WebServices = New dekodiUniversal.Web.WebServices()
         ConfigureWebServices()
-
-        _Licence = New clsLicencing(Me)
     End Sub
 
     ''' <summary>
@@ -209,9 +209,11 @@ Friend Class clsSELVEVELBase
     End Sub
 
     ''' <summary>
-    ''' Überträgt Timeout und Proxy aus den allgemeinen Einstellungen auf die Webservices.
+    ''' Überträgt Kundennummer der Lizenz sowie Timeout und Proxy aus den allgemeinen Einstellungen
+    ''' auf die Webservices.
     ''' </summary>
-    Friend Sub ConfigureWebServices()
+    Private Sub ConfigureWebServices()
+        _WebServices.CustomerNo = _Licence.CustomerNo
         With _GeneralSettings.GeneralSettingsRow
             _WebServices.Timeout = .dekodiWebServicesTimeout
             _WebServices.ProxyIP = .ProxyIP
@@ -434,6 +436,8 @@ Friend Class clsSELVEVELBase
     ''' </summary>
     Friend Sub Save()
         SaveDataBase()
+        ' Die allgemeinen Einstellungen können sich geändert haben.
+        ConfigureWebServices()
         If _Session IsNot Nothing Then _Session.Save(False)
     End Sub
 
@@ -453,7 +457,15 @@ Friend Class clsSELVEVELBase
     ''' aktuellen Session bleibt.
     ''' </summary>
     Friend Sub XMLUnlock()
-        ' TODO nach Sperrschema des Datenbankmanagers
+        ' Der Datenbankmanager legt zu "7.XML" die Sperrdatei "7_" & LockFileName an.
+        Dim CurrentLockFile As String = ""
+        If _Session IsNot Nothing Then CurrentLockFile = _Session.MandateID.ToString & "_" & LockFileName
+
+        For Each LockFile As String In IO.Directory.GetFiles(_DataPath, "*_" & LockFileName)
+            If Not String.Equals(IO.Path.GetFileName(LockFile), CurrentLockFile, StringComparison.OrdinalIgnoreCase) Then
+                IO.File.Delete(LockFile)
+            End If
+        Next
     End Sub
 #End Region
 
@@ -466,7 +478,30 @@ Friend Class clsSELVEVELBase
     Friend Function GetNewLicence(FileName As String) As Boolean
         Dim LicFileName As String = _DataPath & "\" & clsLicencing.SELVEVELLicFileName
         Dim BackupFileName As String = _DataPath & "\" & clsLicencing.SELVEVELLicFileNameBackup
-        ' TODO
+        Dim HadLicence As Boolean = IO.File.Exists(LicFileName)
+
+        Try
+            If HadLicence Then IO.File.Copy(LicFileName, BackupFileName, True)
+            IO.File.Copy(FileName, LicFileName, True)
+        Catch ex As Exception
+            _Messenger.Message(880).Show(FileName, ex.Message)
+            Return False
+        End Try
+
+        _Licence.ReadLicfile()
+        If _Licence.CustomerNo > 0 Then
+            _WebServices.CustomerNo = _Licence.CustomerNo
+            Return True
+        End If
+
+        ' Die neue Datei enthält keine lesbaren Lizenzangaben: die bisherige gilt wieder.
+        If HadLicence Then
+            IO.File.Copy(BackupFileName, LicFileName, True)
+        Else
+            IO.File.Delete(LicFileName)
+        End If
+        _Licence.ReadLicfile()
+        _Messenger.Message(881).Show(FileName)
         Return False
     End Function
 #End Region
