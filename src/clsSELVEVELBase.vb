@@ -149,7 +149,7 @@ Friend Class clsSELVEVELBase
                 Dim Updater As New clsSELVEVELUpdater(Me)
                 Updater.Update(FileName, FileVersion, DataBaseVersion)
             End If
-            _DataSet.ReadXml(FileName)
+            _DataSet.ReadXml(FileName, XmlReadMode.IgnoreSchema)
             _DataSet.AcceptChanges()
         Else
             CreateDataBase()
