@@ -1,6 +1,6 @@
 ''' <summary>
-''' Die typisierten DataSets: die Session-Datenbank eines neuen Mandanten wird in ihre XML-Datei
-''' gespeichert und mit ihren Tabellen wieder geladen.
+''' The typed DataSets: a new mandate's session data saved to its XML file and loaded again with
+''' its tables, and the Validate lists that must know every column of the schema.
 ''' </summary>
 Public Class DataSetTests
 
@@ -37,6 +37,32 @@ Public Class DataSetTests
                 Assert.Equal("", Loaded.Name2)
                 Assert.False(Loaded.IsToDelete)
             End With
+            Converter.CloseSession()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The Validate methods throw for a column their lists do not know, so every column of the
+    ''' schema must be in them (mandate settings for DATEV and Addison, general settings, debtors).
+    ''' </summary>
+    <Fact>
+    Public Sub ValidationListsKnowEveryColumnOfTheSchema()
+        Using env As New TestEnvironment()
+            Dim Converter As SELVEVEL.clsSELVEVELBase = env.NewConverter()
+            Converter.CreateMandate(4711, "Testmandant")
+            Dim Session As SELVEVEL.clsSELVEVELSession = Converter.Session
+            ' The debtors' logic sets the column defaults of new rows (Reworked among them).
+            Dim Debtors As SELVEVEL.clsSELVEVELDebtors = Session.SELVEVEL.SELVEVELDebtors
+            Dim Debtor As SELVEVEL.dtsSELVEVELSession.tabSELVEVELDebtorsRow = Session.DataSet.tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow
+            Debtor.KtoNr = 10001
+            Debtor.Name = "Muster GmbH"
+            Session.DataSet.tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
+
+            Session.MandateSettings.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Import)
+            Session.Datev.DatevSettings.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Import)
+            Session.Addison.AddisonSettings.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Import)
+            Converter.GeneralSettings.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Edit)
+            Debtors.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Edit)
             Converter.CloseSession()
         End Using
     End Sub
