@@ -6,7 +6,8 @@
 '   <Berater>\<Mandant>\OP.csv          open items ("-Format:Offene Posten"), 90 fields a record
 '   <Berater>\<Mandant>\Debitoren.csv   debtors ("-Format:Debitoren/Kreditoren"), 254 fields a record
 ' Both files: code page 1252, ';' separated, no header line, one record a line, in the export's
-' column order; trailing fields left off are written empty. Only records whose account (first field)
+' column order, text fields in double quotes as DATEV writes them (an empty text field is "");
+' trailing fields left off are written as empty text fields. Only records whose account (first field)
 ' lies from -KontoVon to -KontoBis are exported. The target file -Zieldatenpfad\-Zieldatei gets one
 ' header line and the records. An unknown Berater or Mandant writes nothing and ends with exit code 1.
 
@@ -76,9 +77,10 @@ Module modKrexport
             Dim Konto As Long
             If Not Long.TryParse(Line.Split(";"c)(0).Trim.Trim(""""c), Konto) Then Continue For
             If Konto < KontoVon OrElse Konto > KontoBis Then Continue For
-            ' Lines with fewer fields are filled up; longer lines pass unchanged.
-            Dim Missing As Integer = FieldCount - CountFields(Line)
-            If Missing > 0 Then Line &= New String(";"c, Missing)
+            ' Lines with fewer fields are filled up with empty text fields; longer lines pass unchanged.
+            For I As Integer = CountFields(Line) + 1 To FieldCount
+                Line &= ";"""""
+            Next
             Lines.Add(Line)
         Next
 

@@ -9,17 +9,21 @@ Public Class DatevImportTests
     ''' <summary>An open item of account 10001, dated after the factoring start.</summary>
     Private Const OPInRange As String = "10001;;R1;15012026;14022026;119,00;;;;;;;8400;;;;;;Rechnung R1;;01-2026-1;1"
 
-    ''' <summary>A debtor of account 10001 (name, street, postcode, city, country, 30 due days).</summary>
+    ''' <summary>A debtor of account 10001 (obligo 1 in the contact field, 30 due days).</summary>
     Private Shared ReadOnly DebtorInRange As String = DebtorLine(10001, "Muster GmbH")
 
     Private Shared Function DebtorLine(Account As Integer, Name As String) As String
-        Dim Fields(253) As String
+        ' Text fields are quoted as in DATEV's export; the export program fills up the fields after 110.
+        Dim Fields As String() = Enumerable.Repeat("""""", 110).ToArray
         Fields(0) = Account.ToString
-        Fields(1) = Name
-        Fields(15) = "Hauptstr. 1"
-        Fields(17) = "10115"
-        Fields(18) = "Berlin"
-        Fields(19) = "D"
+        Fields(1) = """" & Name & """"
+        Fields(8) = """DE"""
+        Fields(9) = """123456789"""
+        Fields(15) = """Hauptstr. 1"""
+        Fields(17) = """10115"""
+        Fields(18) = """Berlin"""
+        Fields(19) = """D"""
+        Fields(101) = """O=1"""
         Fields(107) = "0"
         Fields(109) = "30"
         Return String.Join(";", Fields)
@@ -41,7 +45,7 @@ Public Class DatevImportTests
         File.WriteAllLines(Path.Combine(MandantFolder, "OP.csv"), OPLines, _Encoding1252)
         File.WriteAllLines(Path.Combine(MandantFolder, "Debitoren.csv"), DebtorLines, _Encoding1252)
 
-        Settings.DatevProgFolder = Path.GetDirectoryName(GetType(DatevImportTests).Assembly.Location)
+        Settings.DatevProgFolder = AppDomain.CurrentDomain.BaseDirectory
         Settings.DatevExportFolder = Directory.CreateDirectory(Path.Combine(env.DataPath, "Export")).FullName
         Settings.SELVEVELExportFolder = Directory.CreateDirectory(Path.Combine(env.DataPath, "SELVEVEL")).FullName
         Settings.DatevDataPath = DatevData
@@ -127,7 +131,7 @@ Public Class DatevImportTests
         InGerman(
             Sub()
                 Using env As New TestEnvironment()
-                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorInRange & ";"})
+                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorInRange & New String(";"c, 150)})
                     Dim ex As Exception = Assert.Throws(Of SELVEVEL.clsDatevReader.DatevCSVLineErrorException)(Sub() Session.Datev.DatevReader.Read())
                     Assert.Contains("Datev-Kundenstamm-Datei", ex.Message)
                 End Using
