@@ -79,6 +79,61 @@ Friend Class frmInternalFunctions
     End Sub
 
     ''' <summary>
+    ''' Write the schema of the base dataset to a file the user picks
+    ''' </summary>
+    Private Sub ButtonExportBaseDataSetSchema_Click(sender As Object, e As EventArgs) Handles ButtonExportBaseDataSetSchema.Click
+
+        ExportDataSetSchema(Me._Converter.DataSet)
+
+    End Sub
+
+    ''' <summary>
+    ''' Write the schema of the session dataset to a file the user picks
+    ''' </summary>
+    Private Sub ButtonExportSessionDataset_Click(sender As Object, e As EventArgs) Handles ButtonExportSessionDataset.Click
+
+        ' Without a session there is no schema to write, and message 765 is shown instead.
+        If _Session IsNot Nothing Then
+
+            ExportDataSetSchema(Me._Session.DataSet)
+
+            Exit Sub
+
+        End If
+
+        _Converter.Messenger.Message(765).Show()
+
+    End Sub
+
+    ''' <summary>
+    ''' Ask for the schema file and write it
+    ''' </summary>
+    Private Sub ExportDataSetSchema(Data As DataSet)
+
+        Using _save As New SaveFileDialog()
+
+            _save.Filter = "XML-Schema (*.xsd)|*.xsd|Alle Dateien (*.*)|*.*"
+            _save.FileName = Data.DataSetName & ".xsd"
+
+            If _save.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                WriteDataSetSchema(Data, _save.FileName)
+            End If
+
+        End Using
+
+    End Sub
+
+    ''' <summary>
+    ''' Write the schema (tables, columns, keys) of a dataset as XSD file
+    ''' </summary>
+    Friend Sub WriteDataSetSchema(Data As DataSet, FileName As String)
+
+        Data.WriteXmlSchema(FileName)
+        _Converter.Messenger.Message(858).Show(FileName)
+
+    End Sub
+
+    ''' <summary>
     ''' Truncate all data related to a specific mandate
     ''' </summary>
     Private Sub ButtonDeleteWithoutSettings_Click(sender As Object, e As EventArgs) Handles ButtonDeleteWithoutSettings.Click
