@@ -120,11 +120,11 @@ Friend Class clsDFBOPs
 
         ' Debtors with a limit of 0 or less are never checked.
         Using DFBDV As New DataView(CType(_Session.DataSet.tabSELVEVELDebtors, DataTable), "LimitUeberwachung>0", "KtoNr", DataViewRowState.CurrentRows)
-            For Each SELVEVELDbtR As dtsSELVEVELSession.tabSELVEVELDebtorsRow In DFBDV
+            For Each SELVEVELDbtR As dtsSELVEVELSession.tabSELVEVELDebtorsRow In DFBDV.Cast(Of DataRowView).Select(Function(RowView) RowView.Row)
 
                 Using OPDV As New DataView(_Session.DataSet.tabDFBOPs, "DebitorenKontoNr=" & SELVEVELDbtR.KtoNr.ToString, "Beleg_Datum, Beleg_Nr", DataViewRowState.CurrentRows)
                     Dim SumUeberLimit As Decimal = 0
-                    For Each SELVEVELOpR As dtsSELVEVELSession.tabDFBOPsRow In OPDV
+                    For Each SELVEVELOpR As dtsSELVEVELSession.tabDFBOPsRow In OPDV.Cast(Of DataRowView).Select(Function(RowView) RowView.Row)
 
                         ' Factoring type 0 subtracts keys 10 and 65. Type 1 subtracts keys 60 and
                         ' 65, but only when the stored sign is "+". All other items, and every
@@ -364,7 +364,7 @@ Friend Class clsDFBOPs
                 ' Items flagged by SetUeberLimit are left out. Rows deleted by SetOPSended are
                 ' excluded by CurrentRows.
                 Using DFBOPsV As New DataView(_Session.DataSet.tabDFBOPs, "SELVEVELObligoNr=" & SELVEVELObligoR.SELVEVELObligoNr.ToString & " AND UeberLimit=false", "DebitorenKontoNr, Beleg_Nr, Beleg_Datum", DataViewRowState.CurrentRows)
-                    For Each DFBOPsR As dtsSELVEVELSession.tabDFBOPsRow In DFBOPsV
+                    For Each DFBOPsR As dtsSELVEVELSession.tabDFBOPsRow In DFBOPsV.Cast(Of DataRowView).Select(Function(RowView) RowView.Row)
                         Row = DFBOPsR
 
                         Dim OPString As String = ""
@@ -551,7 +551,7 @@ Friend Class clsDFBOPs
                 ObligoSum.AcceptChanges()
 
                 Using DFBOPsV As New DataView(_Session.DataSet.tabDFBOPs, "SELVEVELObligoNr=" & SELVEVELObligoR.SELVEVELObligoNr.ToString & " AND UeberLimit=false", "DebitorenKontoNr, Beleg_Nr, Beleg_Datum", DataViewRowState.CurrentRows)
-                    For Each Row As dtsSELVEVELSession.tabDFBOPsRow In DFBOPsV
+                    For Each Row As dtsSELVEVELSession.tabDFBOPsRow In DFBOPsV.Cast(Of DataRowView).Select(Function(RowView) RowView.Row)
 
                         Dim OPString As String = ""
                         OPString = "55"
@@ -678,7 +678,7 @@ Friend Class clsDFBOPs
     ''' </summary>
     Private Sub SyncSELVEVELOpsShadow()
         Using DFBOPSV As New DataView(_Session.DataSet.tabDFBOPsShadow, "", "", DataViewRowState.CurrentRows)
-            For Each DFBOPShadowR As dtsSELVEVELSession.tabDFBOPsShadowRow In DFBOPSV
+            For Each DFBOPShadowR As dtsSELVEVELSession.tabDFBOPsShadowRow In DFBOPSV.Cast(Of DataRowView).Select(Function(RowView) RowView.Row)
                 ' Single quotes are doubled for the RowFilter string literal. Without this, a
                 ' document number containing a quote breaks the filter expression.
                 Using DFBOPV As New DataView(_Session.DataSet.tabDFBOPs, "Beleg_Nr_Original='" & DFBOPShadowR.Beleg_Nr_Original.Replace("'", "''") & "' AND SELVEVELObligoNr=" & DFBOPShadowR.SELVEVELObligoNr.ToString, "", DataViewRowState.CurrentRows)

@@ -193,7 +193,7 @@ Friend Class frmSELVEVELOps
 
         Catch ex As clsDFBOPs.MappedSELVEVELObligoDoesNotExist
             ' The exception's text is the number of the obligo that an included account names.
-            _Messenger.Message(763).Show(ex.Message)
+            _Messenger.Message(859).Show(ex.Message)
         Catch ex As clsDFBOPs.CreateFaxException
             _Messenger.Message(852).Show(ex.Message)
         Finally
