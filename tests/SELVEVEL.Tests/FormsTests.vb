@@ -5,6 +5,18 @@ Imports SELVEVEL
 ''' call, and the edits of a page through its grid.
 ''' </summary>
 Public Class FormsTests
+    Implements IDisposable
+
+    ''' <summary>The program works in German: dates such as "01.01.2000" are read in that culture.</summary>
+    Private ReadOnly _OldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Threading.Thread.CurrentThread.CurrentCulture = _OldCulture
+    End Sub
 
     ''' <summary>
     ''' A DATEV mandate of the given factoring type (0 cooperative, 1 comfort) with its folders,
@@ -16,7 +28,7 @@ Public Class FormsTests
         Dim Session As clsSELVEVELSession = Converter.Session
         With Session.MandateSettings.MandateSettingsRow
             .SELVEVELFactoringTypeID = FactoringTypeID
-            .DatevProgFolder = Path.GetDirectoryName(GetType(FormsTests).Assembly.Location)
+            .DatevProgFolder = AppDomain.CurrentDomain.BaseDirectory
             .DatevExportFolder = Directory.CreateDirectory(Path.Combine(env.DataPath, "Export")).FullName
             .SELVEVELExportFolder = Directory.CreateDirectory(Path.Combine(env.DataPath, "SELVEVEL")).FullName
             .OpExportBalancesFolder = Directory.CreateDirectory(Path.Combine(env.DataPath, "Ausgleich")).FullName
@@ -100,6 +112,188 @@ Public Class FormsTests
             Assert.Equal(2, File.ReadAllLines(OPFile).Length)
             Assert.Equal(7, Session.MandateSettings.MandateSettingsRow.LastExportOPPresentationListNo)
             Assert.Single(Session.DataSet.tabOPExportBalanceHeaders)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CooperativeOPExportWritesTheOPFileAndTheFaxDocument()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 0)
+            Dim Template As String = Path.Combine(env.DataPath, "Meldungsfax.txt")
+            File.WriteAllText(Template, "Kontoauszug [[KTOAZGNR]] vom [[KTOAZGDATUM]]" & vbLf & "[[SELVEVEL]]" & vbLf)
+            Session.MandateSettings.MandateSettingsRow.SELVEVELFaxWordTemplateFileName = Template
+            Dim Started As Date = Now.AddSeconds(-1)
+            Dim Page As New frmSELVEVELOps(Session.SELVEVEL.DFBOPs)
+
+            Dim Count As Integer = Page.ExportOPs(
+                Function(Dlg As Form)
+                    Dim Cooperative As dlgMeldungsfaxKoopFactoring = DirectCast(Dlg, dlgMeldungsfaxKoopFactoring)
+                    Cooperative.Show()
+                    Application.DoEvents()
+                    Cooperative.TextBoxKontoauszugNr.Text = "4711"
+                    Cooperative.OK_Button.PerformClick()
+                    Return Cooperative.DialogResult = DialogResult.OK
+                End Function)
+
+            Assert.Equal(2, Count)
+            Assert.Equal(850, dekodiUniversal.Messenger.LastMessageID)
+            Assert.True(File.Exists(Path.Combine(env.DataPath, "SELVEVEL", "5_" & Format(Now, "ddMMyyyy") & ".txt")))
+            ' The Word stand-in keeps the visible document as a text file in the temporary folder.
+            Dim Fax As FileInfo = New DirectoryInfo(Path.GetTempPath()).GetFiles("Dokument_*.txt").
+                Single(Function(Doc) Doc.LastWriteTime >= Started AndAlso File.ReadAllText(Doc.FullName).Contains("Kontoauszug 4711"))
+            Assert.Contains("Muster Factoring", File.ReadAllText(Fax.FullName))
+            Fax.Delete()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OPExportStopsAtAnIncludedAccountOfAnUnknownObligo()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 0)
+            Session.DataSet.tabIncludedAccounts.AddtabIncludedAccountsRow(10001, 7, "Obligo fehlt")
+            Dim Page As New frmSELVEVELOps(Session.SELVEVEL.DFBOPs)
+
+            ' The cooperative export asks for its fax data only after writing, so no dialog comes.
+            Assert.Equal(-1, Page.ExportOPs(Function(Dlg As Form) False))
+            Assert.Equal(859, dekodiUniversal.Messenger.LastMessageID)
+            Assert.Empty(Directory.GetFiles(Path.Combine(env.DataPath, "SELVEVEL")))
+        End Using
+    End Sub
+
+    ''' <summary>A comfort mandate after one OP export, and the balance header that export wrote.</summary>
+    Private Shared Function ExportedComfortSession(env As TestEnvironment, ByRef HeaderID As Integer) As clsSELVEVELSession
+        Dim Session As clsSELVEVELSession = NewSession(env, 1)
+        Session.SELVEVEL.DFBOPs.WriteOPsMain()
+        HeaderID = Session.DataSet.tabOPExportBalanceHeaders.Single().OPExportBalanceHeaderID
+        Return Session
+    End Function
+
+    <Fact>
+    Public Sub BalanceExportWritesTheDatevBookingFiles()
+        Using env As New TestEnvironment()
+            Dim HeaderID As Integer
+            Dim Session As clsSELVEVELSession = ExportedComfortSession(env, HeaderID)
+            Dim Page As New frmDFBOPExportBalanceHeaders(Session.SELVEVEL.DFBOPExportBalanceHeaders)
+
+            Assert.Equal(2, Page.ExportBalance(HeaderID, New Date(2026, 3, 2)))
+            Assert.True(File.Exists(Path.Combine(env.DataPath, "Ausgleich", "ED00001")))
+            Assert.True(File.Exists(Path.Combine(env.DataPath, "Ausgleich", "EV01")))
+            Assert.Equal(New Date(2026, 3, 2), Session.DataSet.tabOPExportBalanceHeaders.Single().OpExportBalanceValueDate)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BalanceExportRefusesAForeignCurrencyObligo()
+        Using env As New TestEnvironment()
+            Dim HeaderID As Integer
+            Dim Session As clsSELVEVELSession = ExportedComfortSession(env, HeaderID)
+            Session.DataSet.tabSELVEVELObligos.Single().CurrencyCode = "USD"
+            Dim Page As New frmDFBOPExportBalanceHeaders(Session.SELVEVEL.DFBOPExportBalanceHeaders)
+
+            Assert.Equal(-1, Page.ExportBalance(HeaderID, New Date(2026, 3, 2)))
+            Assert.Equal(857, dekodiUniversal.Messenger.LastMessageID)
+            Assert.Empty(Directory.GetFiles(Path.Combine(env.DataPath, "Ausgleich")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IncludedAccountsAreReadFromACSVFile()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Session.DataSet.tabSELVEVELObligos.AddtabSELVEVELObligosRow(2, "EUR", "Zweites Obligo", 1361, New Date(2000, 1, 1), New Date(2050, 12, 31))
+            Dim CSV As String = Path.Combine(env.DataPath, "Konten.csv")
+            File.WriteAllLines(CSV, {"KtoNr;ObligoNr;Beschreibung", "10001;1;Inland", "20001;2;Ausland"}, Text.Encoding.GetEncoding(1252))
+            Dim Page As New frmIncludedAccounts(Session.IncludedAccounts)
+
+            Assert.Equal(2, Page.ImportIncludedAccountsCSV(CSV))
+            Assert.Equal(855, dekodiUniversal.Messenger.LastMessageID)
+            Assert.Equal(2, Session.DataSet.tabIncludedAccounts.Single(Function(Account) Account.IncludedAccountNo = 20001).SELVEVELObligoNr)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IncludedAccountsCSVWithAWrongHeaderIsRefused()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim CSV As String = Path.Combine(env.DataPath, "Konten.csv")
+            File.WriteAllLines(CSV, {"Konto;Obligo;Text", "10001;1;Inland"})
+            Dim Page As New frmIncludedAccounts(Session.IncludedAccounts)
+
+            Assert.Equal(-1, Page.ImportIncludedAccountsCSV(CSV))
+            Assert.Equal(799, dekodiUniversal.Messenger.LastMessageID)
+            Assert.Empty(Session.DataSet.tabIncludedAccounts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletingAnObligoDeletesItsDebtorsAndIncludedAccounts()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            With Session.DataSet
+                .tabSELVEVELObligos.AddtabSELVEVELObligosRow(2, "EUR", "Zweites Obligo", 1361, New Date(2000, 1, 1), New Date(2050, 12, 31))
+                .tabIncludedAccounts.AddtabIncludedAccountsRow(10001, 1, "Inland")
+                .tabIncludedAccounts.AddtabIncludedAccountsRow(20001, 2, "Ausland")
+                Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = .tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow
+                Debtor.KtoNr = 10001
+                Debtor.SELVEVELObligoNr = 1
+                Debtor.Name = "Muster GmbH"
+                .tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
+            End With
+            Dim Page As New frmSELVEVELObligos(Session.SELVEVEL.SELVEVELObligos)
+
+            Assert.True(Page.DeleteObligo(1))
+            Assert.Equal(2, Session.SELVEVEL.SELVEVELObligos.SELVEVELObligosView.Cast(Of DataRowView).Single()("SELVEVELObligoNr"))
+            Assert.Empty(Session.DataSet.tabSELVEVELDebtors)
+            Assert.Equal(20001, Session.IncludedAccounts.IncludedAccountsView.Cast(Of DataRowView).Single()("IncludedAccountNo"))
+            Assert.Empty(Session.DataSet.tabDFBOPs)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Types a value into a cell of the grid and leaves the cell for OPTo, as a user does, and
+    ''' returns the number of the message the page showed (0 for none).
+    ''' </summary>
+    Private Shared Function EnterValue(Grid As DataGridView, ColumnName As String, Value As String) As Integer
+        dekodiUniversal.Messenger.LastMessageID = 0
+        Grid.CurrentCell = Grid.Rows(0).Cells(ColumnName)
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = Value
+        Grid.NotifyCurrentCellDirty(True)
+        Grid.CurrentCell = Grid.Rows(0).Cells("OPTo")
+        Return dekodiUniversal.Messenger.LastMessageID
+    End Function
+
+    <Fact>
+    Public Sub ObligoEditsAreCheckedWithTheCodesMessages()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim Page As New frmSELVEVELObligos(Session.SELVEVEL.SELVEVELObligos)
+            Using Host As New Form()
+                Host.Controls.Add(Page)
+                Host.Show()
+                Page.Show()
+                Application.DoEvents()
+
+                ' An empty company name and an obligo number beyond 9999 are refused.
+                Assert.Equal(650, EnterValue(Page.DataGridview1, "SELVEVELCompanyName", ""))
+                Page.DataGridview1.CancelEdit()
+                Assert.Equal(646, EnterValue(Page.DataGridview1, "SELVEVELObligoNr", "10000"))
+                Page.DataGridview1.CancelEdit()
+                Assert.Equal(0, EnterValue(Page.DataGridview1, "SELVEVELCompanyName", "Neue Firma"))
+                Assert.Equal("Neue Firma", Session.DataSet.tabSELVEVELObligos.Single().SELVEVELCompanyName)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SchemaOfTheSessionDataSetIsWrittenToAFile()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim Schema As String = Path.Combine(env.DataPath, "Session.xsd")
+            Using Functions As New frmInternalFunctions(Session.Parent)
+                Functions.WriteDataSetSchema(Session.DataSet, Schema)
+            End Using
+            Assert.Contains("tabDFBOPsSended", File.ReadAllText(Schema))
         End Using
     End Sub
 
