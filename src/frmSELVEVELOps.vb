@@ -196,6 +196,10 @@ Friend Class frmSELVEVELOps
             _Messenger.Message(859).Show(ex.Message)
         Catch ex As clsDFBOPs.CreateFaxException
             _Messenger.Message(852).Show(ex.Message)
+        Catch ex As Exception
+            ' As in the debtor export, any other failure (e.g. no printer installed) is shown, and
+            ' what was done so far is saved.
+            _Messenger.Message(860).Show(ex.Message & ControlChars.NewLine & ex.StackTrace)
         Finally
             If DlgComfort IsNot Nothing Then DlgComfort.Dispose()
         End Try
