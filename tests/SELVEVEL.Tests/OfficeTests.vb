@@ -23,36 +23,37 @@ Public Class OfficeTests
         Return Captured.ToString().Split({ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Last()
     End Function
 
-    Private Shared Sub AddObligo(Session As clsSELVEVELSession, ObligoNr As Integer, CompanyName As String)
-        Dim Obligo As dtsSELVEVELSession.tabSELVEVELObligosRow = Session.DataSet.tabSELVEVELObligos.NewtabSELVEVELObligosRow()
-        Obligo.SELVEVELObligoNr = ObligoNr
-        Obligo.CurrencyCode = "EUR"
-        Obligo.SELVEVELCompanyName = CompanyName
-        Obligo.OpExportBalancesTransitAccount = 1360
-        Obligo.OPFrom = New Date(2026, 3, 5)
-        Session.DataSet.tabSELVEVELObligos.AddtabSELVEVELObligosRow(Obligo)
-    End Sub
-
     <Fact>
-    Public Sub GridToExcelWritesVisibleRowsAndColumns()
+    Public Sub DebtorGridToExcelWritesVisibleRowsAndColumns()
         Using env As New TestEnvironment(), Converter As clsSELVEVELBase = env.NewConverter()
             Converter.CreateMandate(4711, "Muster GmbH")
-            AddObligo(Converter.Session, 12, "Muster; Factoring GmbH")
-            AddObligo(Converter.Session, 345, "Beispiel AG")
+            Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = Converter.Session.DataSet.tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow()
+            Debtor.KtoNr = 10001
+            Debtor.SELVEVELObligoNr = 12
+            Debtor.Name = "Kunde; Eins GmbH"
+            Debtor.NettoTage = 30
+            Debtor.LimitWunsch = 5000
+            Debtor.LimitUeberwachung = 0
+            Debtor.LastExportDate = New Date(2026, 3, 5)
+            Debtor.Reworked = True
+            Converter.Session.DataSet.tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
 
-            Using Form As New Form(), Grid As New DataGridView With {.AllowUserToAddRows = False, .Dock = DockStyle.Fill}
-                Form.Controls.Add(Grid)
-                Grid.DataSource = Converter.Session.DataSet.tabSELVEVELObligos
-                Form.Show()
-                Grid.Columns("OpExportBalancesTransitAccount").Visible = False
+            Using Host As New Form(), Page As New frmSELVEVELDebtors(Converter.Session.SELVEVEL.SELVEVELDebtors)
+                Host.Controls.Add(Page)
+                Host.Show()
+                Page.Show()
+                Application.DoEvents()
 
-                Dim CsvFile As String = OutputFileOf(Sub() clsUniversal.DataGridViewToExcel(Grid, True))
+                Dim CsvFile As String = OutputFileOf(Sub() Page.ToolStripButtonExportDebtorsExcel.PerformClick())
 
-                Dim Lines As String() = File.ReadAllLines(CsvFile)
+                Assert.Equal(85, dekodiUniversal.Messenger.LastMessageID)
+                Dim Csv As String = File.ReadAllText(CsvFile)
                 File.Delete(CsvFile)
-                Assert.Equal({"SELVEVELObligoNr;CurrencyCode;SELVEVELCompanyName;OPFrom;OPTo",
-                              "12;EUR;""Muster; Factoring GmbH"";05.03.2026;",
-                              "345;EUR;Beispiel AG;05.03.2026;"}, Lines)
+                ' The page shows its first columns only; header line breaks stay inside quotes.
+                Assert.Equal("""Debitor" & vbLf & "Konto-Nr."";""Debitor" & vbLf & "Obligo-Nr."";Name;Ort;""Limitwunsch " & vbLf & "in Währung"";" &
+                             """zu überwachendes Limit" & vbLf & "in Währung"";""Letztmals" & vbLf & "übermittelt am"";Beschreibung;Bearbeitet;" &
+                             """Bei SELVEVEL" & vbLf & "löschen""" & Environment.NewLine &
+                             "10001;12;""Kunde; Eins GmbH"";;5000;0;05.03.2026;;x;" & Environment.NewLine, Csv)
             End Using
         End Using
     End Sub
@@ -61,7 +62,7 @@ Public Class OfficeTests
     Public Sub FaxCooperativeFactoringFillsTemplate()
         Using env As New TestEnvironment(), Converter As clsSELVEVELBase = env.NewConverter()
             Converter.CreateMandate(4711, "Muster GmbH")
-            AddObligo(Converter.Session, 12, "Muster Factoring GmbH")
+            Converter.Session.DataSet.tabSELVEVELObligos.AddtabSELVEVELObligosRow(12, "EUR", "Muster Factoring GmbH", 1360, New Date(2000, 1, 1), New Date(2050, 12, 31))
             Dim Sums As dtsSELVEVELSession.tabSELVEVELObligoSumsRow = Converter.Session.DataSet.tabSELVEVELObligoSums.NewtabSELVEVELObligoSumsRow()
             Sums.SELVEVELObligoNr = 12
             Sums.CurrencyCode = "EUR"
