@@ -250,17 +250,27 @@ Public Class FormsTests
     End Sub
 
     ''' <summary>
-    ''' Types a value into a cell of the grid and leaves the cell for OPTo, as a user does, and
-    ''' returns the number of the message the page showed (0 for none).
+    ''' Types a value into a cell of the grid's first row and leaves the cell for another one, as a
+    ''' user does, and returns the number of the message the page showed (0 for none).
     ''' </summary>
-    Private Shared Function EnterValue(Grid As DataGridView, ColumnName As String, Value As String) As Integer
+    Private Shared Function EnterValue(Grid As DataGridView, ColumnName As String, Value As String, LeaveTo As String) As Integer
         dekodiUniversal.Messenger.LastMessageID = 0
         Grid.CurrentCell = Grid.Rows(0).Cells(ColumnName)
         Grid.BeginEdit(True)
         Grid.EditingControl.Text = Value
         Grid.NotifyCurrentCellDirty(True)
-        Grid.CurrentCell = Grid.Rows(0).Cells("OPTo")
+        Grid.CurrentCell = Grid.Rows(0).Cells(LeaveTo)
         Return dekodiUniversal.Messenger.LastMessageID
+    End Function
+
+    ''' <summary>Shows a page in a window, as the main window does, so its grid is bound.</summary>
+    Private Shared Function Shown(Page As Form) As Form
+        Dim Host As New Form()
+        Host.Controls.Add(Page)
+        Host.Show()
+        Page.Show()
+        Application.DoEvents()
+        Return Host
     End Function
 
     <Fact>
@@ -268,19 +278,31 @@ Public Class FormsTests
         Using env As New TestEnvironment()
             Dim Session As clsSELVEVELSession = NewSession(env, 1)
             Dim Page As New frmSELVEVELObligos(Session.SELVEVEL.SELVEVELObligos)
-            Using Host As New Form()
-                Host.Controls.Add(Page)
-                Host.Show()
-                Page.Show()
-                Application.DoEvents()
-
+            Using Host As Form = Shown(Page)
+                Dim Grid As DataGridView = Page.DataGridview1
                 ' An empty company name and an obligo number beyond 9999 are refused.
-                Assert.Equal(650, EnterValue(Page.DataGridview1, "SELVEVELCompanyName", ""))
-                Page.DataGridview1.CancelEdit()
-                Assert.Equal(646, EnterValue(Page.DataGridview1, "SELVEVELObligoNr", "10000"))
-                Page.DataGridview1.CancelEdit()
-                Assert.Equal(0, EnterValue(Page.DataGridview1, "SELVEVELCompanyName", "Neue Firma"))
+                Assert.Equal(650, EnterValue(Grid, "SELVEVELCompanyName", "", "OPTo"))
+                Grid.CancelEdit()
+                Assert.Equal(646, EnterValue(Grid, "SELVEVELObligoNr", "10000", "OPTo"))
+                Grid.CancelEdit()
+                Assert.Equal(0, EnterValue(Grid, "SELVEVELCompanyName", "Neue Firma", "OPTo"))
                 Assert.Equal("Neue Firma", Session.DataSet.tabSELVEVELObligos.Single().SELVEVELCompanyName)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SentOPEditsAreCheckedWithTheCodesMessages()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Session.SELVEVEL.DFBOPs.SetOPSended(Session.DataSet.tabDFBOPs.First().ID)
+            Dim Page As New frmDFBOPsSended(Session.SELVEVEL.DFBOPsSended)
+            Using Host As Form = Shown(Page)
+                Dim Grid As DataGridView = Page.DataGridview1
+                ' An empty document number and a debtor outside the mandate's number range.
+                Assert.Equal(710, EnterValue(Grid, "Beleg_Nr_Original", "", "Description"))
+                Grid.CancelEdit()
+                Assert.Equal(708, EnterValue(Grid, "DebitorenKontoNr", "99", "Description"))
             End Using
         End Using
     End Sub
