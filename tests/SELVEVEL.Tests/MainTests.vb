@@ -4,6 +4,18 @@ Imports SELVEVEL
 ''' The main window's start and commands: licence refusal at start, mandates, Addison import.
 ''' </summary>
 Public Class MainTests
+    Implements IDisposable
+
+    ''' <summary>The program works in German: dates such as "01.01.1900" are read in that culture.</summary>
+    Private ReadOnly _OldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Threading.Thread.CurrentThread.CurrentCulture = _OldCulture
+    End Sub
 
     ''' <summary>
     ''' The main window with its modal dialogs recorded instead of shown.
@@ -13,7 +25,7 @@ Public Class MainTests
 
         Friend ReadOnly Dialogs As New List(Of String)
 
-        Protected Friend Overrides Sub ShowDialogForm(Dialog As Form)
+        Protected Overrides Sub ShowDialogForm(Dialog As Form)
             Dialogs.Add(Dialog.Name)
             Dialog.Dispose()
         End Sub
