@@ -65,7 +65,6 @@ Friend Class frmSELVEVELOps
                 Next
                 .AutoResizeColumns()
             End With
-            SetObligoFilterItems()
             _GridInitialized = True
         End If
         If DataGridview2.DataSource Is Nothing Then
@@ -240,6 +239,8 @@ Friend Class frmSELVEVELOps
         End If
         If doBind Then
             SetDatabindings()
+            ' The OPs may have been read anew while the page was hidden.
+            SetObligoFilterItems()
         End If
     End Sub
 
