@@ -259,14 +259,11 @@ Friend Class clsSELVEVELBase
 
     ''' <summary>
     ''' Schlüssel, mit dem die Lizenzdatei und der Überbrückungscode entschlüsselt werden. Steht für
-    ''' den Schlüssel des Herstellers, der nicht bekannt ist: Lizenzdateien des Herstellers lassen
-    ''' sich damit nicht lesen, die Lizenzprüfung bleibt also in Kraft.
+    ''' den Schlüssel des Herstellers, der nicht bekannt ist: ersatzweise ein bei jedem Start neuer
+    ''' Zufallsschlüssel, so dass sich keine Lizenzdatei und kein Code dafür herstellen lässt und
+    ''' die Lizenzprüfung in Kraft bleibt.
     ''' </summary>
-    Friend ReadOnly Property CSSLayer As String
-        Get
-            Return "SELVEVEL"
-        End Get
-    End Property
+    Friend ReadOnly Property CSSLayer As String = Guid.NewGuid.ToString("N")
 
     Friend ReadOnly Property DataSet As dtsSELVEVELBase
         Get
