@@ -1,8 +1,20 @@
 ' The typed DataSet classes are generated from dtsSELVEVELSession.xsd at build time. The generator
 ' writes tables that only enumerate untyped rows; this part adds IEnumerable(Of row) to each
-' table, so the LINQ queries on the tables see typed rows.
+' table, so the LINQ queries on the tables see typed rows. The generator also ignores a column's
+' null value "(Empty)" (msprop:nullValue="_empty"); the tables whose columns carry it store
+' Nothing as "" instead (EmptyNullValue).
 
 Partial Public Class dtsSELVEVELSession
+
+    ''' <summary>
+    ''' A string column whose default is "" takes Nothing or DBNull as "", so its typed property
+    ''' reads "" where the column would otherwise throw StrongTypingException. VB's Replace returns
+    ''' Nothing for an empty text.
+    ''' </summary>
+    Friend Shared Sub EmptyNullValue(ByVal e As DataColumnChangeEventArgs)
+        If e.Column.DataType Is GetType(String) AndAlso "".Equals(e.Column.DefaultValue) _
+            AndAlso (e.ProposedValue Is Nothing OrElse IsDBNull(e.ProposedValue)) Then e.ProposedValue = ""
+    End Sub
 
     Partial Public Class tabDataBaseVersionDataTable
         Implements IEnumerable(Of tabDataBaseVersionRow)
@@ -162,6 +174,11 @@ Partial Public Class dtsSELVEVELSession
         Private Function GetTypedEnumerator() As IEnumerator(Of tabDatevDebtorsRow) Implements IEnumerable(Of tabDatevDebtorsRow).GetEnumerator
             Return Rows.Cast(Of tabDatevDebtorsRow).GetEnumerator
         End Function
+
+        Protected Overrides Sub OnColumnChanging(ByVal e As DataColumnChangeEventArgs)
+            EmptyNullValue(e)
+            MyBase.OnColumnChanging(e)
+        End Sub
     End Class
 
     Partial Public Class tabDatevBookingsDataTable

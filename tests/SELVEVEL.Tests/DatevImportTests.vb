@@ -102,6 +102,27 @@ Public Class DatevImportTests
     End Sub
 
     <Fact>
+    Public Sub ImportTakesADebtorWithEmptyTextFields()
+        InGerman(
+            Sub()
+                Using env As New TestEnvironment()
+                    ' No EU VAT id and no contact: DATEV writes these fields empty, without quotes.
+                    Dim Fields As String() = DebtorInRange.Split(";"c)
+                    Fields(9) = ""
+                    Fields(101) = ""
+                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {String.Join(";", Fields)})
+
+                    Session.Datev.DatevReader.Read()
+                    Session.Datev.DatevTransformer.TransformDebtors()
+
+                    Assert.Equal("", Session.DataSet.tabDatevDebtors.Single().EGUStID)
+                    Assert.Equal("", Session.DataSet.tabSELVEVELDebtors.Single().UStIdentNo)
+                    Assert.Equal(1, Session.DataSet.tabSELVEVELDebtors.Single().SELVEVELObligoNr)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ImportFailsWhenTheExportWritesNoFile()
         InGerman(
             Sub()
