@@ -42,6 +42,7 @@ Friend Class frmAddisonOPsNotSellable
     Friend Sub New(ByVal AddisonOpsNotSellable As clsAddisonOPsNotSellable)
         Me.InitializeComponent()
         Me._AddisonOpsNotSellable = AddisonOpsNotSellable
+        _Messenger = _AddisonOpsNotSellable.Parent.Parent.Parent.Messenger
 
         Me.TopLevel = False
         Me.Dock = DockStyle.Fill
