@@ -122,7 +122,7 @@ Friend Class frmAddisonOPsNotSellable
                     .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 End With
 
-                With DataGridview1.Columns("BuchungsText")
+                With DataGridview1.Columns("Buchungstext")
                     .HeaderText = "Buchungstext"
                     .HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 End With
