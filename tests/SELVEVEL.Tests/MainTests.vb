@@ -146,6 +146,8 @@ Public Class MainTests
             Using Main As TestMain = NewAddisonMain(env)
                 Dim Data As dtsSELVEVELSession = Main.Converter.Session.DataSet
                 MandateID = Main.Converter.Session.MandateID
+                ' The tree was rebuilt for the bookkeeping system switched to Addison.
+                Assert.NotNull(Main.Tree.GetNode("frmAddisonSettings"))
 
                 Assert.True(Main.Import())
                 Assert.Equal(674, dekodiUniversal.Messenger.LastMessageID)
