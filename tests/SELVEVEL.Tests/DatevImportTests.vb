@@ -7,10 +7,10 @@ Public Class DatevImportTests
     Private Shared ReadOnly _Encoding1252 As Text.Encoding = Text.Encoding.GetEncoding(1252)
 
     ''' <summary>An open item of account 10001, dated after the factoring start.</summary>
-    Private Const OPInRange As String = "10001;;R1;15012026;14022026;119,00;;;;;;;8400;;;;;;Rechnung R1;;01-2026-1;1"
+    Friend Const OPInRange As String = "10001;;R1;15012026;14022026;119,00;;;;;;;8400;;;;;;Rechnung R1;;01-2026-1;1"
 
     ''' <summary>A debtor of account 10001 (obligo 1 in the contact field, 30 due days).</summary>
-    Private Shared ReadOnly DebtorInRange As String = DebtorLine(10001, "Muster GmbH")
+    Friend Shared ReadOnly DebtorInRange As String = DebtorLine(10001, "Muster GmbH")
 
     Private Shared Function DebtorLine(Account As Integer, Name As String) As String
         ' Text fields are quoted as in DATEV's export; the export program fills up the fields after 110.
@@ -29,14 +29,20 @@ Public Class DatevImportTests
         Return String.Join(";", Fields)
     End Function
 
-    ''' <summary>
-    ''' A DATEV mandate (factoring start 01.01.2026, accounts 10000–69999, debtor export on, one
-    ''' obligo) whose DATEV data the stand-in finds in the data folder the mandate names.
-    ''' </summary>
+    ''' <summary>A new DATEV mandate with the given DATEV data (see <see cref="WriteDatevData"/>).</summary>
     Private Shared Function NewDatevSession(env As TestEnvironment, OPLines As String(), DebtorLines As String()) As SELVEVEL.clsSELVEVELSession
         Dim Converter As SELVEVEL.clsSELVEVELBase = env.NewConverter()
         Converter.CreateMandate(5, "Datev-Mandant")
-        Dim Session As SELVEVEL.clsSELVEVELSession = Converter.Session
+        WriteDatevData(env, Converter.Session, OPLines, DebtorLines)
+        Return Converter.Session
+    End Function
+
+    ''' <summary>
+    ''' Makes a new mandate's session a DATEV mandate (factoring start 01.01.2026, accounts
+    ''' 10000–69999, debtor export on, one obligo) whose DATEV data, written here, the stand-in
+    ''' finds in the data folder the mandate names.
+    ''' </summary>
+    Friend Shared Sub WriteDatevData(env As TestEnvironment, Session As SELVEVEL.clsSELVEVELSession, OPLines As String(), DebtorLines As String())
         Dim Settings As SELVEVEL.dtsSELVEVELSession.tabMandateSettingsRow = Session.MandateSettings.MandateSettingsRow
 
         Dim DatevData As String = Path.Combine(env.DataPath, "DATEV")
@@ -56,107 +62,80 @@ Public Class DatevImportTests
         Obligo.SELVEVELObligoNr = 1
         Obligo.CurrencyCode = "EUR"
         Session.DataSet.tabSELVEVELObligos.AddtabSELVEVELObligosRow(Obligo)
-        Return Session
-    End Function
-
-    ''' <summary>Runs a test body with the German culture the DATEV dates and amounts are written in.</summary>
-    Private Shared Sub InGerman(Body As Action)
-        Dim OldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Body()
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = OldCulture
-        End Try
     End Sub
 
     <Fact>
     Public Sub ImportReadsTheExportAndTransformsIt()
-        InGerman(
-            Sub()
-                Using env As New TestEnvironment()
-                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env,
-                        {OPInRange,
-                         "10002;;R0;15122025;14012026;50,00;;;;;;;8400;;;;;;vor dem Start;;12-2025-1;2",
-                         "70001;;R9;15012026;14022026;80,00;;;;;;;8400;;;;;;ausserhalb;;01-2026-1;3"},
-                        {DebtorInRange, DebtorLine(70001, "Fremd AG")})
-                    Dim Reader As SELVEVEL.clsDatevReader = Session.Datev.DatevReader
+        Using env As New TestEnvironment()
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env,
+                {OPInRange,
+                 "10002;;R0;15122025;14012026;50,00;;;;;;;8400;;;;;;vor dem Start;;12-2025-1;2",
+                 "70001;;R9;15012026;14022026;80,00;;;;;;;8400;;;;;;ausserhalb;;01-2026-1;3"},
+                {DebtorInRange, DebtorLine(70001, "Fremd AG")})
+            Dim Reader As SELVEVEL.clsDatevReader = Session.Datev.DatevReader
 
-                    Assert.Equal(-1, Reader.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Import).MessageID)
-                    Reader.Read()
+            Assert.Equal(-1, Reader.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Import).MessageID)
+            Reader.Read()
 
-                    Assert.Equal("R1", Session.DataSet.tabDatevOP.Single().RGNr)
-                    Assert.Equal(119D, Session.DataSet.tabDatevOP.Single().UmsatzBasisW)
-                    Assert.Equal(10001, Session.DataSet.tabDatevDebtors.Single().KtoNr)
-                    Assert.Equal("Import erfolgreich abgeschlossen.", Session.MandateSettings.MandateSettingsRow.LastImportStatus)
+            Assert.Equal("R1", Session.DataSet.tabDatevOP.Single().RGNr)
+            Assert.Equal(119D, Session.DataSet.tabDatevOP.Single().UmsatzBasisW)
+            Assert.Equal(10001, Session.DataSet.tabDatevDebtors.Single().KtoNr)
+            Assert.Equal("Import erfolgreich abgeschlossen.", Session.MandateSettings.MandateSettingsRow.LastImportStatus)
 
-                    Session.Datev.DatevTransformer.TransformDebtors()
-                    Session.Datev.DatevTransformer.TransformOPs()
+            Session.Datev.DatevTransformer.TransformDebtors()
+            Session.Datev.DatevTransformer.TransformOPs()
 
-                    Assert.Equal("Muster GmbH", Session.DataSet.tabSELVEVELDebtors.Single().Name)
-                    ' The new debtor's master data has not been sent yet, so its open item waits.
-                    Assert.Equal("R1", Session.DataSet.tabNotSellableDatevOPs.Single().RGNr)
-                    Assert.Empty(Session.DataSet.tabDFBOPs)
-                End Using
-            End Sub)
+            Assert.Equal("Muster GmbH", Session.DataSet.tabSELVEVELDebtors.Single().Name)
+            ' The new debtor's master data has not been sent yet, so its open item waits.
+            Assert.Equal("R1", Session.DataSet.tabNotSellableDatevOPs.Single().RGNr)
+            Assert.Empty(Session.DataSet.tabDFBOPs)
+        End Using
     End Sub
 
     <Fact>
     Public Sub ImportTakesADebtorWithEmptyTextFields()
-        InGerman(
-            Sub()
-                Using env As New TestEnvironment()
-                    ' No EU VAT id and no contact: DATEV writes these fields empty, without quotes.
-                    Dim Fields As String() = DebtorInRange.Split(";"c)
-                    Fields(9) = ""
-                    Fields(101) = ""
-                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {String.Join(";", Fields)})
+        Using env As New TestEnvironment()
+            ' No EU VAT id and no contact: DATEV writes these fields empty, without quotes.
+            Dim Fields As String() = DebtorInRange.Split(";"c)
+            Fields(9) = ""
+            Fields(101) = ""
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {String.Join(";", Fields)})
 
-                    Session.Datev.DatevReader.Read()
-                    Session.Datev.DatevTransformer.TransformDebtors()
+            Session.Datev.DatevReader.Read()
+            Session.Datev.DatevTransformer.TransformDebtors()
 
-                    Assert.Equal("", Session.DataSet.tabDatevDebtors.Single().EGUStID)
-                    Assert.Equal("", Session.DataSet.tabSELVEVELDebtors.Single().UStIdentNo)
-                    Assert.Equal(1, Session.DataSet.tabSELVEVELDebtors.Single().SELVEVELObligoNr)
-                End Using
-            End Sub)
+            Assert.Equal("", Session.DataSet.tabDatevDebtors.Single().EGUStID)
+            Assert.Equal("", Session.DataSet.tabSELVEVELDebtors.Single().UStIdentNo)
+            Assert.Equal(1, Session.DataSet.tabSELVEVELDebtors.Single().SELVEVELObligoNr)
+        End Using
     End Sub
 
     <Fact>
     Public Sub ImportFailsWhenTheExportWritesNoFile()
-        InGerman(
-            Sub()
-                Using env As New TestEnvironment()
-                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorInRange})
-                    ' A Berater the DATEV data does not know: the export program writes nothing.
-                    Session.MandateSettings.MandateSettingsRow.DatevBeraterNo = 4711
-                    Assert.Throws(Of SELVEVEL.clsDatevReader.DatevOpFileNotGeneratedException)(Sub() Session.Datev.DatevReader.Read())
-                End Using
-            End Sub)
+        Using env As New TestEnvironment()
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorInRange})
+            ' A Berater the DATEV data does not know: the export program writes nothing.
+            Session.MandateSettings.MandateSettingsRow.DatevBeraterNo = 4711
+            Assert.Throws(Of SELVEVEL.clsDatevReader.DatevOpFileNotGeneratedException)(Sub() Session.Datev.DatevReader.Read())
+        End Using
     End Sub
 
     <Fact>
     Public Sub ImportFailsOnAnOPLineWithTooManyFields()
-        InGerman(
-            Sub()
-                Using env As New TestEnvironment()
-                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange & New String(";"c, 80)}, {DebtorInRange})
-                    Dim ex As Exception = Assert.Throws(Of SELVEVEL.clsDatevReader.DatevCSVLineErrorException)(Sub() Session.Datev.DatevReader.Read())
-                    Assert.Contains("Datev-Op-Datei", ex.Message)
-                End Using
-            End Sub)
+        Using env As New TestEnvironment()
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange & New String(";"c, 80)}, {DebtorInRange})
+            Dim ex As Exception = Assert.Throws(Of SELVEVEL.clsDatevReader.DatevCSVLineErrorException)(Sub() Session.Datev.DatevReader.Read())
+            Assert.Contains("Datev-Op-Datei", ex.Message)
+        End Using
     End Sub
 
     <Fact>
     Public Sub ImportFailsOnADebtorLineWithTooManyFields()
-        InGerman(
-            Sub()
-                Using env As New TestEnvironment()
-                    Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorInRange & New String(";"c, 150)})
-                    Dim ex As Exception = Assert.Throws(Of SELVEVEL.clsDatevReader.DatevCSVLineErrorException)(Sub() Session.Datev.DatevReader.Read())
-                    Assert.Contains("Datev-Kundenstamm-Datei", ex.Message)
-                End Using
-            End Sub)
+        Using env As New TestEnvironment()
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorInRange & New String(";"c, 150)})
+            Dim ex As Exception = Assert.Throws(Of SELVEVEL.clsDatevReader.DatevCSVLineErrorException)(Sub() Session.Datev.DatevReader.Read())
+            Assert.Contains("Datev-Kundenstamm-Datei", ex.Message)
+        End Using
     End Sub
 
 End Class

@@ -5,18 +5,6 @@ Imports SELVEVEL
 ''' call, and the edits of a page through its grid.
 ''' </summary>
 Public Class FormsTests
-    Implements IDisposable
-
-    ''' <summary>The program works in German: dates such as "01.01.2000" are read in that culture.</summary>
-    Private ReadOnly _OldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-
-    Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Threading.Thread.CurrentThread.CurrentCulture = _OldCulture
-    End Sub
 
     ''' <summary>
     ''' A DATEV mandate of the given factoring type (0 cooperative, 1 comfort) with its folders,

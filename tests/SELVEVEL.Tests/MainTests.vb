@@ -1,21 +1,9 @@
 Imports SELVEVEL
 
 ''' <summary>
-''' The main window's start and commands: licence refusal at start, mandates, Addison import.
+''' The main window's start and commands: licence refusal at start, mandates, DATEV and Addison import.
 ''' </summary>
 Public Class MainTests
-    Implements IDisposable
-
-    ''' <summary>The program works in German: dates such as "01.01.1900" are read in that culture.</summary>
-    Private ReadOnly _OldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-
-    Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Threading.Thread.CurrentThread.CurrentCulture = _OldCulture
-    End Sub
 
     ''' <summary>
     ''' The main window with its modal dialogs recorded instead of shown.
@@ -160,6 +148,25 @@ Public Class MainTests
             Using Converter As clsSELVEVELBase = env.NewConverter()
                 Converter.OpenMandate(MandateID)
                 Assert.Equal(2, Converter.Session.DataSet.tabAddisonOP.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DatevImportReadsThroughTheExportProgramAndShowsStatus()
+        Using env As New TestEnvironment()
+            Using Main As New TestMain()
+                Main.Converter = env.NewConverter()
+                Main.NewMandate(5, "Datev-Mandant")
+                Dim Data As dtsSELVEVELSession = Main.Converter.Session.DataSet
+                DatevImportTests.WriteDatevData(env, Main.Converter.Session, {DatevImportTests.OPInRange}, {DatevImportTests.DebtorInRange})
+
+                Assert.True(Main.Import())
+                Assert.Equal("R1", Data.tabDatevOP.Single().RGNr)
+                Assert.Equal("Muster GmbH", Data.tabSELVEVELDebtors.Single().Name)
+                Assert.Equal("R1", Data.tabNotSellableDatevOPs.Single().RGNr)
+                Assert.Equal({"dlgDataStatus"}, Main.Dialogs)
+                Main.CloseProgram()
             End Using
         End Using
     End Sub

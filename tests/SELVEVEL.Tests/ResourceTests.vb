@@ -16,32 +16,25 @@ Public Class ResourceTests
 
     <Fact>
     Public Sub BuildConstructsEveryTreeFormForDatevAndAddison()
-        ' The program runs in a German culture: the logic classes parse German date texts.
-        Dim OldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Using env As New TestEnvironment(), Converter As clsSELVEVELBase = env.NewConverter(), Tree As New clsMainTreeview()
-                Assert.True(Converter.CreateMandate(4711, "Muster GmbH"))
-                With Converter.Session.MandateSettings.MandateSettingsRow
-                    .UseDebtorExport = True
-                    .SELVEVELFactoringTypeID = 1
-                End With
-                Dim FormTypes As New HashSet(Of String)
-                For Each BookkeepingSystemID As Integer In {0, 1}
-                    Converter.Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = BookkeepingSystemID
-                    Tree.Build(Converter.Session)
-                    Dim Forms As New List(Of Form)
-                    CollectForms(Tree.Nodes, Forms)
-                    For Each TreeForm As Form In Forms
-                        FormTypes.Add(TreeForm.GetType.Name)
-                    Next
-                    Tree.Unload()
+        Using env As New TestEnvironment(), Converter As clsSELVEVELBase = env.NewConverter(), Tree As New clsMainTreeview()
+            Assert.True(Converter.CreateMandate(4711, "Muster GmbH"))
+            With Converter.Session.MandateSettings.MandateSettingsRow
+                .UseDebtorExport = True
+                .SELVEVELFactoringTypeID = 1
+            End With
+            Dim FormTypes As New HashSet(Of String)
+            For Each BookkeepingSystemID As Integer In {0, 1}
+                Converter.Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = BookkeepingSystemID
+                Tree.Build(Converter.Session)
+                Dim Forms As New List(Of Form)
+                CollectForms(Tree.Nodes, Forms)
+                For Each TreeForm As Form In Forms
+                    FormTypes.Add(TreeForm.GetType.Name)
                 Next
-                Assert.Equal(22, FormTypes.Count)
-            End Using
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = OldCulture
-        End Try
+                Tree.Unload()
+            Next
+            Assert.Equal(22, FormTypes.Count)
+        End Using
     End Sub
 
 End Class
