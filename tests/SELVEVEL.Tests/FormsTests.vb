@@ -280,6 +280,19 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub AnAccountTypedIntoTheNewRowIsAddedOnce()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim Page As New frmRevenueAccounts(Session.RevenueAccounts)
+            Using Host As Form = Shown(Page)
+                ' The empty list shows only the new row.
+                Assert.Equal(0, EnterValue(Page.DataGridview1, "RevAccountNo", "5000", "Description"))
+                Assert.Equal(5000, Session.DataSet.tabRevenueAccounts.Single().RevAccountNo)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SentOPEditsAreCheckedWithTheCodesMessages()
         Using env As New TestEnvironment()
             Dim Session As clsSELVEVELSession = NewSession(env, 1)
