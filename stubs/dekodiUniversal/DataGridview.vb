@@ -27,28 +27,38 @@ Namespace dekodiUniversal
             End If
         End Sub
 
-        ''' <summary>
-        ''' Entering the new row of a bound list adds the row to the list at once: the base grid
-        ''' of Mono loses itself in a pending new row of a data view.
-        ''' </summary>
-        Private _AddingRow As Boolean
+        Private _Moving As Boolean
 
+        ''' <summary>
+        ''' Moves the current cell around two faults of Mono's grid on a bound data view: a pending new
+        ''' row loses itself (entering the new row adds a row to the table at once instead), and a
+        ''' value that moves its row in a sorted view rebuilds the rows under the current cell (the
+        ''' row is committed only after the current cell is let go).
+        ''' </summary>
         Protected Overrides Function SetCurrentCellAddressCore(columnIndex As Integer, rowIndex As Integer, setAnchorCellAddress As Boolean, validateCurrentCell As Boolean, throughMouseClick As Boolean) As Boolean
-            If rowIndex >= 0 AndAlso rowIndex = NewRowIndex AndAlso DataSource IsNot Nothing AndAlso BindingContext IsNot Nothing Then
-                ' The list moves its position to the added row while adding it; that move is ignored.
-                If _AddingRow Then Return False
-                Dim Manager As CurrencyManager = CType(BindingContext(DataSource, DataMember), CurrencyManager)
-                ' A row of the view still in edit breaks the view when another row is added.
+            ' The moves of the list while a row is committed or added are ignored.
+            If _Moving Then Return False
+            Dim Manager As CurrencyManager = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, CType(BindingContext(DataSource, DataMember), CurrencyManager))
+            Dim View As System.Data.DataView = If(Manager Is Nothing, Nothing, TryCast(Manager.List, System.Data.DataView))
+            Dim AddRow As Boolean = View IsNot Nothing AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
+            Dim Item As System.ComponentModel.IEditableObject = If(CurrentCell Is Nothing, Nothing, TryCast(CurrentCell.OwningRow.DataBoundItem, System.ComponentModel.IEditableObject))
+            If View Is Nothing OrElse Not AddRow AndAlso (Item Is Nothing OrElse Not IsCurrentCellInEditMode) Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+            _Moving = True
+            Try
+                If Item IsNot Nothing Then Item.BeginEdit()
                 If IsCurrentCellInEditMode AndAlso Not EndEdit() Then Return False
-                Manager.EndCurrentEdit()
-                _AddingRow = True
-                Dim Table As System.Data.DataTable = CType(Manager.List, System.Data.DataView).Table
-                Dim NewRow As System.Data.DataRow = Table.NewRow()
-                Table.Rows.Add(NewRow)
+                If Not MyBase.SetCurrentCellAddressCore(-1, -1, True, False, False) Then Return False
+                If Item IsNot Nothing Then Item.EndEdit()
+                Dim NewRow As System.Data.DataRow = Nothing
+                If AddRow Then
+                    NewRow = View.Table.NewRow()
+                    View.Table.Rows.Add(NewRow)
+                End If
                 Manager.Refresh()
-                _AddingRow = False
-                rowIndex = Rows.Cast(Of DataGridViewRow)().First(Function(Row) TypeOf Row.DataBoundItem Is System.Data.DataRowView AndAlso CType(Row.DataBoundItem, System.Data.DataRowView).Row Is NewRow).Index
-            End If
+                If AddRow Then rowIndex = Rows.Cast(Of DataGridViewRow)().First(Function(Row) TypeOf Row.DataBoundItem Is System.Data.DataRowView AndAlso CType(Row.DataBoundItem, System.Data.DataRowView).Row Is NewRow).Index
+            Finally
+                _Moving = False
+            End Try
             Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
         End Function
 
