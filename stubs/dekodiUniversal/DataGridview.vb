@@ -43,19 +43,20 @@ Namespace dekodiUniversal
             Dim AddRow As Boolean = View IsNot Nothing AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
             Dim Item As System.ComponentModel.IEditableObject = If(CurrentCell Is Nothing, Nothing, TryCast(CurrentCell.OwningRow.DataBoundItem, System.ComponentModel.IEditableObject))
             If View Is Nothing OrElse Not AddRow AndAlso (Item Is Nothing OrElse Not IsCurrentCellInEditMode) Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+            Dim Target As System.Data.DataRow = If(AddRow OrElse rowIndex < 0, Nothing, TryCast(Rows(rowIndex).DataBoundItem, System.Data.DataRowView)?.Row)
             _Moving = True
             Try
                 If Item IsNot Nothing Then Item.BeginEdit()
                 If IsCurrentCellInEditMode AndAlso Not EndEdit() Then Return False
                 If Not MyBase.SetCurrentCellAddressCore(-1, -1, True, False, False) Then Return False
                 If Item IsNot Nothing Then Item.EndEdit()
-                Dim NewRow As System.Data.DataRow = Nothing
                 If AddRow Then
-                    NewRow = View.Table.NewRow()
-                    View.Table.Rows.Add(NewRow)
+                    Target = View.Table.NewRow()
+                    View.Table.Rows.Add(Target)
                 End If
                 Manager.Refresh()
-                If AddRow Then rowIndex = Rows.Cast(Of DataGridViewRow)().First(Function(Row) TypeOf Row.DataBoundItem Is System.Data.DataRowView AndAlso CType(Row.DataBoundItem, System.Data.DataRowView).Row Is NewRow).Index
+                ' The current cell follows its row to the row's place in the sorted view.
+                If Target IsNot Nothing Then rowIndex = Rows.Cast(Of DataGridViewRow)().First(Function(Row) TypeOf Row.DataBoundItem Is System.Data.DataRowView AndAlso CType(Row.DataBoundItem, System.Data.DataRowView).Row Is Target).Index
             Finally
                 _Moving = False
             End Try
