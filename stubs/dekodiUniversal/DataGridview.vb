@@ -63,6 +63,36 @@ Namespace dekodiUniversal
             Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
         End Function
 
+        Protected Overrides Function CreateRowsInstance() As DataGridViewRowCollection
+            Return New BoundRowCollection(Me)
+        End Function
+
+        ''' <summary>
+        ''' Rows whose removal deletes the bound row of a data view, as on Windows; Mono's grid only
+        ''' drops the grid row.
+        ''' </summary>
+        Private Class BoundRowCollection
+            Inherits DataGridViewRowCollection
+
+            Private ReadOnly _Grid As System.Windows.Forms.DataGridView
+
+            Friend Sub New(Grid As System.Windows.Forms.DataGridView)
+                MyBase.New(Grid)
+                _Grid = Grid
+            End Sub
+
+            Public Overrides Sub Remove(dataGridViewRow As DataGridViewRow)
+                Dim Item As System.Data.DataRowView = TryCast(dataGridViewRow.DataBoundItem, System.Data.DataRowView)
+                If Item Is Nothing Then
+                    MyBase.Remove(dataGridViewRow)
+                Else
+                    ' The current cell is let go first, so the grid does not move it into the new row.
+                    _Grid.CurrentCell = Nothing
+                    Item.Delete()
+                End If
+            End Sub
+        End Class
+
         ''' <summary>
         ''' Commits the pending cell and row edit to the bound data source. Throws when the data
         ''' source refuses the values.
