@@ -27,6 +27,72 @@ Namespace dekodiUniversal
             End If
         End Sub
 
+        Private _Moving As Boolean
+
+        ''' <summary>
+        ''' Moves the current cell around two faults of Mono's grid on a bound data view: a pending new
+        ''' row loses itself (entering the new row adds a row to the table at once instead), and a
+        ''' value that moves its row in a sorted view rebuilds the rows under the current cell (the
+        ''' row is committed only after the current cell is let go).
+        ''' </summary>
+        Protected Overrides Function SetCurrentCellAddressCore(columnIndex As Integer, rowIndex As Integer, setAnchorCellAddress As Boolean, validateCurrentCell As Boolean, throughMouseClick As Boolean) As Boolean
+            ' The moves of the list while a row is committed or added are ignored.
+            If _Moving Then Return False
+            Dim Manager As CurrencyManager = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, CType(BindingContext(DataSource, DataMember), CurrencyManager))
+            Dim View As System.Data.DataView = If(Manager Is Nothing, Nothing, TryCast(Manager.List, System.Data.DataView))
+            Dim AddRow As Boolean = View IsNot Nothing AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
+            Dim Item As System.ComponentModel.IEditableObject = If(CurrentCell Is Nothing, Nothing, TryCast(CurrentCell.OwningRow.DataBoundItem, System.ComponentModel.IEditableObject))
+            If View Is Nothing OrElse Not AddRow AndAlso (Item Is Nothing OrElse Not IsCurrentCellInEditMode) Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+            Dim Target As System.Data.DataRow = If(AddRow OrElse rowIndex < 0, Nothing, TryCast(Rows(rowIndex).DataBoundItem, System.Data.DataRowView)?.Row)
+            _Moving = True
+            Try
+                If Item IsNot Nothing Then Item.BeginEdit()
+                If IsCurrentCellInEditMode AndAlso Not EndEdit() Then Return False
+                If Not MyBase.SetCurrentCellAddressCore(-1, -1, True, False, False) Then Return False
+                If Item IsNot Nothing Then Item.EndEdit()
+                If AddRow Then
+                    Target = View.Table.NewRow()
+                    View.Table.Rows.Add(Target)
+                End If
+                Manager.Refresh()
+                ' The current cell follows its row to the row's place in the sorted view.
+                If Target IsNot Nothing Then rowIndex = Rows.Cast(Of DataGridViewRow)().First(Function(Row) TypeOf Row.DataBoundItem Is System.Data.DataRowView AndAlso CType(Row.DataBoundItem, System.Data.DataRowView).Row Is Target).Index
+            Finally
+                _Moving = False
+            End Try
+            Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+        End Function
+
+        Protected Overrides Function CreateRowsInstance() As DataGridViewRowCollection
+            Return New BoundRowCollection(Me)
+        End Function
+
+        ''' <summary>
+        ''' Rows whose removal deletes the bound row of a data view, as on Windows; Mono's grid only
+        ''' drops the grid row.
+        ''' </summary>
+        Private Class BoundRowCollection
+            Inherits DataGridViewRowCollection
+
+            Private ReadOnly _Grid As System.Windows.Forms.DataGridView
+
+            Friend Sub New(Grid As System.Windows.Forms.DataGridView)
+                MyBase.New(Grid)
+                _Grid = Grid
+            End Sub
+
+            Public Overrides Sub Remove(dataGridViewRow As DataGridViewRow)
+                Dim Item As System.Data.DataRowView = TryCast(dataGridViewRow.DataBoundItem, System.Data.DataRowView)
+                If Item Is Nothing Then
+                    MyBase.Remove(dataGridViewRow)
+                Else
+                    ' The current cell is let go first, so the grid does not move it into the new row.
+                    _Grid.CurrentCell = Nothing
+                    Item.Delete()
+                End If
+            End Sub
+        End Class
+
         ''' <summary>
         ''' Commits the pending cell and row edit to the bound data source. Throws when the data
         ''' source refuses the values.
