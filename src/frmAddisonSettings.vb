@@ -30,8 +30,8 @@ Friend Class frmAddisonSettings
         Me._Messenger = Me._AddisonSettings.Parent.Parent.Parent.Messenger
 
         Me._ErrorProvider = New ErrorProvider()
-        ' A BlinkRate of 0 keeps the error icon steady.
-        Me._ErrorProvider.BlinkRate = 0
+        ' Never blinking keeps the error icon steady (a blink rate of 0 throws on Mono).
+        Me._ErrorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink
 
         ' One handler serves both events because ShowFolderControls reads ASPMode itself.
         AddHandler Me._Converter.ASPModusActivated, AddressOf ShowFolderControls

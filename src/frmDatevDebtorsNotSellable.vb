@@ -330,7 +330,7 @@ Friend Class frmDatevDebtorsNotSellable
 
         ' Each name must match an existing column. An unknown name returns Nothing, and setting
         ' Visible on it would throw.
-        Dim ColumnsHidden() As String = {"Strasse", "PLZ", "KundenNr", "EGLand", "EGUStID", "NationalKz", "AnsprechpKunde", "DebFaelligTage", "Kreditlimit"}
+        Dim ColumnsHidden() As String = {"Strasse", "PLZ", "KundenNr", "EGLand", "EGUStID", "NationalKZ", "AnsprechpKunde", "DebFaelligTage", "Kreditlimit"}
 
         For Each Col As String In ColumnsHidden
 

@@ -33,8 +33,8 @@ Friend Class frmDatevSettings
         _Messenger = _Converter.Messenger
 
         _ErrorProvider = New ErrorProvider
-        ' A BlinkRate of 0 keeps the error icon steady.
-        _ErrorProvider.BlinkRate = 0
+        ' Never blinking keeps the error icon steady (a blink rate of 0 throws on Mono).
+        _ErrorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink
 
         ' Both events call the same handler because ShowFolderControls reads ASPMode itself.
         AddHandler _Converter.ASPModusActivated, AddressOf ShowFolderControls

@@ -27,8 +27,8 @@ Friend Class frmGeneralSettings
     _GeneralSettings.GeneralSettingsRow.AcceptChanges()
 
     _ErrorProvider = New ErrorProvider()
-    ' A zero blink rate keeps the error icon steady.
-    _ErrorProvider.BlinkRate = 0
+    ' Never blinking keeps the error icon steady (a blink rate of 0 throws on Mono).
+    _ErrorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink
 
     DialogResult = DialogResult.OK
 

@@ -25,8 +25,8 @@ Friend Class frmMandateSettings
         _Messenger = _Converter.Messenger
 
         _ErrorProvider = New System.Windows.Forms.ErrorProvider()
-        ' With a blink rate of 0, error icons stay steady.
-        _ErrorProvider.BlinkRate = 0
+        ' Never blinking keeps the error icons steady (a blink rate of 0 throws on Mono).
+        _ErrorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink
 
         ' Both ASP events only re-run ShowControls. These handlers must stay paired with the
         ' RemoveHandler calls in the Closing handler, or the converter keeps the closed form
