@@ -307,4 +307,29 @@ Public Class FormsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SettingsPageShowsTheCodesMessageForAnEmptyField()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 0)
+            Dim Page As New frmDatevSettings(Session.Datev.DatevSettings)
+            Using Host As Form = Shown(Page)
+                ' The refused value also marks the field with the page's error icon.
+                Page.txtDatevBeraterNo.Text = ""
+                Page.ValidateChildren()
+                Assert.Equal(35, dekodiUniversal.Messenger.LastMessageID)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NotTransferableDatevDebtorsPageHidesItsRareColumns()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 0)
+            Dim Page As New frmDatevDebtorsNotSellable(Session.Datev.DatevDebtorsNotSellable)
+            Using Host As Form = Shown(Page)
+                Assert.False(Page.DataGridview1.Columns("NationalKZ").Visible)
+            End Using
+        End Using
+    End Sub
+
 End Class
