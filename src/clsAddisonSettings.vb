@@ -141,15 +141,15 @@ Friend Class clsAddisonSettings
                 Case "DatevFieldValue"
                 Case "FinancialYearBeginDay", "FinancialYearBeginMonth", "DatevOPDataCategoryID", "DatevOPDataFormatVersion", "DatevDebtorsCategoryID", "DatevDebtorsFormatVersion", "DatevDataPath"
                 '------------------------------------------
-                Case "AddisonImportFolder"
-                Case "DebtorsNoCircleStart"
-                Case "DebtorsNoCircleEnd"
-                Case "ExcludeAccountSortierschluessel"
-                Case "FitFibuOPNr"
-                Case "UseDebtorExport"
-                Case "ExportOnlyDebtorsWithOP"
-                Case "IgnoreForeigNCurrencies"
-                Case "DebtorNoCutDirection"
+                Case "AddisonImportFolder",
+                     "DebtorsNoCircleStart",
+                     "DebtorsNoCircleEnd",
+                     "ExcludeAccountSortierschluessel",
+                     "FitFibuOPNr",
+                     "UseDebtorExport",
+                     "ExportOnlyDebtorsWithOP",
+                     "IgnoreForeigNCurrencies",
+                     "DebtorNoCutDirection"
 
                     'aufzurufende Validierungsfunktionen
                     Result = Validate(Column.ColumnName, MandateSettingsRow(Column.ColumnName).ToString)

@@ -72,7 +72,7 @@ Friend Class clsDatevWriter
             Success = False
         End If
 
-        If Success = True Then
+        If Success = True AndAlso _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = 0 Then
             If _Datev.DatevSettings.Validate(clsSELVEVELBase.ValdiationLevels.Import).MessageID <> -1 Then
                 Result.MessageID = 766
             End If

@@ -173,8 +173,9 @@ Friend Class frmAddisonSettings
     End Sub
 
     ''' <summary>
-    ''' Setup runs once, on whichever of Shown or VisibleChanged fires first. Any later event leaves
-    ''' _DoValidateEvents False, which turns the Validating and Validated handlers into no-ops.
+    ''' Setup runs on whichever of Shown or VisibleChanged fires first, and again whenever the form
+    ''' becomes visible. While the form is hidden, _DoValidateEvents stays False, which turns the
+    ''' Validating and Validated handlers into no-ops.
     ''' </summary>
     Private Sub frmSettingsAddison_Shown_Or_VisibleChanged(sender As Object, e As EventArgs) Handles Me.Shown, Me.VisibleChanged
 
@@ -182,8 +183,8 @@ Friend Class frmAddisonSettings
         If (Me._HasShown = False) Then
             DoHandle = True
             Me._HasShown = True
-        ElseIf (Me.Visible = False) Then
-            DoHandle = False
+        Else
+            DoHandle = Me.Visible
         End If
 
         If (DoHandle = True) Then

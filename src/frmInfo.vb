@@ -64,12 +64,13 @@ Friend Class frmInfo
                 txtLastImportDate.Text = Format(_Session.MandateSettings.MandateSettingsRow.LastImportDate, "dd.MM.yyyy")
             End If
 
-            ' This counts the rows now held in the session DataSet, not a stored figure.
-            txtImportedOPCount.Text = _Session.DataSet.tabDatevOP.Rows.Count.ToString
+            ' This counts the rows now held in the session DataSet of the mandate's bookkeeping
+            ' system, not a stored figure.
+            txtImportedOPCount.Text = If(_Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = 1, _Session.DataSet.tabAddisonOP.Rows.Count, _Session.DataSet.tabDatevOP.Rows.Count).ToString
 
             If _Session.MandateSettings.MandateSettingsRow.UseDebtorExport = True Then
                 lblImportedDebtorCount.Visible = True
-                txtImportedDebtorCount.Text = _Session.DataSet.tabDatevDebtors.Rows.Count.ToString
+                txtImportedDebtorCount.Text = If(_Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = 1, _Session.DataSet.tabAddisonDebtors.Rows.Count, _Session.DataSet.tabDatevDebtors.Rows.Count).ToString
             Else
                 ' The value is cleared so a count from an earlier refresh is not left behind.
                 txtImportedDebtorCount.Text = ""
