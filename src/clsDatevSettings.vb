@@ -313,7 +313,7 @@ Friend Class clsDatevSettings
                     Catch ex As Exception
                         ' No matching operator leaves OpValueRequired False, so the value must
                         ' then be blank or 797 is raised; any other exception is passed on.
-                        If Not ex.Message.Contains("Die Sequenz enthält keine Elemente.") Then Throw ex
+                        If Not TypeOf ex Is InvalidOperationException Then Throw ex
                     End Try
 
                     If OpValueRequired And Value.Trim.Length = 0 Then sqlMessageID = 796

@@ -101,7 +101,7 @@ Friend Class clsDatevWriter
         With _Datev.DatevSettings.MandateSettingsRow
             .LastOPExportBalanceDate = ExportDate
             .LastOPExportBalanceStatus = "Export fehlgeschlagen."
-            .LastExportDebtorFileName = "Keine Datei erzeugt."
+            .LastOPExportBalanceFileName = "Keine Datei erzeugt."
             .AcceptChanges()
         End With
 

@@ -707,9 +707,7 @@ Friend Class clsSELVEVELDebtors
         If KnockAccounts.Count = 0 Then
           drNew = _Session.DataSet.tabKnockAccounts.AddtabKnockAccountsRow(drDebtor.KtoNr, (drDebtor.Name & " - " & Description).Trim())
           drNew.AcceptChanges()
-        End If
-
-        If KnockAccounts.Count > 0 Then
+        Else
           drNew = DirectCast(KnockAccounts.Item(0).Row, dtsSELVEVELSession.tabKnockAccountsRow)
           ' An entry with an empty description takes the debtor name before the new text is
           ' appended.

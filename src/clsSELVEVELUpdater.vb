@@ -44,7 +44,7 @@ Friend Class clsSELVEVELUpdater
     End Function
 
     ''' <summary>
-    ''' Deletes every file directly in DataPath whose path contains _SIC in any letter case;
+    ''' Deletes every file directly in DataPath whose name contains _SIC in any letter case;
     ''' subfolders are not searched.
     ''' </summary>
     Private Sub CleanDataPath(ByVal DataPath As String)
@@ -52,7 +52,7 @@ Friend Class clsSELVEVELUpdater
 
         If Not Files Is Nothing AndAlso Files.Length > 0 Then
             For Each f As String In Files
-                If f.ToUpper.Contains("_SIC") Then
+                If System.IO.Path.GetFileName(f).ToUpper.Contains("_SIC") Then
                     System.IO.File.Delete(f)
                 End If
             Next f
@@ -878,7 +878,7 @@ Friend Class clsSELVEVELUpdater
 
             ' Every row is first reset to the no-filter defaults, then the two old exclusion flags
             ' are mapped onto the single Datev filter. If both flags are true, the AnsprechpKund
-            ' filter wins because it is assigned last: DatevFieldName AnsprechpKund with value P.
+            ' filter wins because it is assigned last: DatevFieldName AnsprechpKunde with value P.
             For Each Row As DataRow In Table.Rows
                 Row("UseDatevFields") = "false"
                 Row("DatevFieldName") = ""
@@ -893,15 +893,15 @@ Friend Class clsSELVEVELUpdater
                     Row("UseDatevFields") = "true"
                     Row("DatevFieldName") = "InfoInhalt10"
                     Row("DatevFieldUseMode") = clsDatevDebtors.DatevFieldUseMode.Exclude
-                    Row("DatevFieldOperator") = "gleich"
+                    Row("DatevFieldOperator") = "ist gleich"
                     Row("DatevFieldValue") = "10"
                 End If
 
                 If CBool(Row("ExcludeAccountAnsprechpKund")) = True Then
                     Row("UseDatevFields") = "true"
-                    Row("DatevFieldName") = "AnsprechpKund"
+                    Row("DatevFieldName") = "AnsprechpKunde"
                     Row("DatevFieldUseMode") = clsDatevDebtors.DatevFieldUseMode.Exclude
-                    Row("DatevFieldOperator") = "gleich"
+                    Row("DatevFieldOperator") = "ist gleich"
                     Row("DatevFieldValue") = "P"
                 End If
             Next

@@ -66,13 +66,18 @@ Friend Class frmMain
 
         If Not CheckLicence() Then Return False
 
-        If _Converter.GeneralSettings.GeneralSettingsRow.ActivateASPModeFromStart Then
-            _Converter.GeneralSettings.ASPMode = True
-        End If
+        ApplyASPMode()
 
         Return True
 
     End Function
+
+    ''' <summary>
+    ''' Sets the ASP mode at start from "ASP-Modus beim Start aktivieren", on or off.
+    ''' </summary>
+    Friend Sub ApplyASPMode()
+        _Converter.GeneralSettings.ASPMode = _Converter.GeneralSettings.GeneralSettingsRow.ActivateASPModeFromStart
+    End Sub
 
     ''' <summary>
     ''' Validates the licence. On failure the user sees the reason and the licence dialog (new
