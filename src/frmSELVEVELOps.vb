@@ -251,6 +251,20 @@ Friend Class frmSELVEVELOps
         End If
     End Sub
 
+    ''' <summary>
+    ''' A double-click on an OP row shows the imported OPs of the row's debtor in a window of their
+    ''' own, with the row's original invoice number selected.
+    ''' </summary>
+    Private Sub DataGridview1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridview1.CellDoubleClick
+        Dim OP As DataRowView = If(e.RowIndex < 0, Nothing, TryCast(DataGridview1.Rows(e.RowIndex).DataBoundItem, DataRowView))
+        If OP Is Nothing Then Exit Sub
+        If _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = 1 Then
+            Call New frmAddisonOPs(_Session.Addison.AddisonOPs, True, CInt(OP("DebitorenKontoNr")), OP("Beleg_Nr_Original").ToString).Show()
+        Else
+            Call New frmDatevOPs(_Session.Datev.DatevOps, True, CInt(OP("DebitorenKontoNr")), OP("Beleg_Nr_Original").ToString).Show()
+        End If
+    End Sub
+
     Private Sub DataGridview1_MouseWheel(sender As Object, e As MouseEventArgs) Handles DataGridview1.MouseWheel
         ' Scrolling with the wheel discards any uncommitted cell edit.
         DataGridview1.CancelEdit()
