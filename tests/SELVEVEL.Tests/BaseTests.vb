@@ -43,8 +43,10 @@ Public Class BaseTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub StartOnOldBaseFileUpdatesBaseAndMandateFiles()
+    <Theory>
+    <InlineData("true", "false", "InfoInhalt10")>
+    <InlineData("false", "true", "AnsprechpKunde")>
+    Public Sub StartOnOldBaseFileUpdatesBaseAndMandateFiles(ExcludeInfoInhalt10 As String, ExcludeAccountAnsprechpKund As String, DatevFieldName As String)
         Using env As New TestEnvironment()
             File.WriteAllText(Path.Combine(env.DataPath, clsSELVEVELBase.BaseDataBaseFileName),
                 "<dtsSELVEVELBase>" &
@@ -59,7 +61,13 @@ Public Class BaseTests
                 "<dtsSELVEVELSession>" &
                 "<tabDataBaseVersion><Version>14.4.1</Version></tabDataBaseVersion>" &
                 "<tabMandateSettings><MandateID>1</MandateID><MandateNo>4711</MandateNo><MandateName>Alt GmbH</MandateName>" &
-                "<ExcludeInfoInhalt10>true</ExcludeInfoInhalt10><ExcludeAccountAnsprechpKund>false</ExcludeAccountAnsprechpKund></tabMandateSettings>" &
+                "<DatevProgFolder /><DatevExportFolder /><DatevBeraterNo>1234</DatevBeraterNo><DebtorsNoCircleStart>10000</DebtorsNoCircleStart><DebtorsNoCircleEnd>69999</DebtorsNoCircleEnd>" &
+                "<ScontoAccount>0</ScontoAccount><SELVEVELDebtorDefaultLimit>0</SELVEVELDebtorDefaultLimit><CurrentYear>2014</CurrentYear><ImpersonalAccountLength>4</ImpersonalAccountLength>" &
+                "<SELVEVELExportFolder /><UseDebtorExport>true</UseDebtorExport><ExportOnlyDebtorsWithOP>false</ExportOnlyDebtorsWithOP><AutoAcceptDebtorDataChanges>false</AutoAcceptDebtorDataChanges>" &
+                "<FitFibuOPNr>false</FitFibuOPNr><IgnoreForeignCurrencies>false</IgnoreForeignCurrencies><BookkeepingSystemID>0</BookkeepingSystemID>" &
+                "<SetDeleteFlagIfDebtorDoesNotExist>false</SetDeleteFlagIfDebtorDoesNotExist><UseBookkeepingSystemLimit>false</UseBookkeepingSystemLimit><DeleteOldSELVEVELExportFiles>false</DeleteOldSELVEVELExportFiles>" &
+                "<BookStornosAlwaysAsCreditItem>false</BookStornosAlwaysAsCreditItem><ExcludeAccountSortierschluessel>0</ExcludeAccountSortierschluessel><SELVEVELFactoringTypeID>0</SELVEVELFactoringTypeID>" &
+                "<ExcludeInfoInhalt10>" & ExcludeInfoInhalt10 & "</ExcludeInfoInhalt10><ExcludeAccountAnsprechpKund>" & ExcludeAccountAnsprechpKund & "</ExcludeAccountAnsprechpKund></tabMandateSettings>" &
                 "</dtsSELVEVELSession>")
 
             Using Converter As clsSELVEVELBase = env.NewConverter()
@@ -70,11 +78,18 @@ Public Class BaseTests
 
                 Converter.OpenMandate(1)
                 With Converter.Session.MandateSettings.MandateSettingsRow
-                    Assert.Equal("InfoInhalt10", .DatevFieldName)
+                    Assert.Equal(DatevFieldName, .DatevFieldName)
                     Assert.True(.SetDueToDate)
                     Assert.Equal(1, .DebtorNoCutDirection)
                     Assert.Equal(1, .FinancialYearBeginMonth)
                 End With
+                ' The Datev page of the updated mandate opens with the rule's operator chosen, and
+                ' an operator the program does not know is reported as 797.
+                Dim Page As New frmDatevSettings(Converter.Session.Datev.DatevSettings)
+                Page.Show()
+                Assert.Equal("ist gleich", Page.ComboBoxDatevFieldOperator.SelectedValue)
+                Converter.Session.MandateSettings.MandateSettingsRow.DatevFieldOperator = "gleich"
+                Assert.Equal(797, Converter.Session.Datev.DatevSettings.Validate(Page.txtDatevFieldValue, New ErrorProvider(), False).MessageID)
             End Using
         End Using
     End Sub

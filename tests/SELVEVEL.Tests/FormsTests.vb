@@ -156,11 +156,16 @@ Public Class FormsTests
         Return Session
     End Function
 
-    <Fact>
-    Public Sub BalanceExportWritesTheDatevBookingFiles()
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub BalanceExportWritesTheDatevBookingFiles(BookkeepingSystemID As Integer)
         Using env As New TestEnvironment()
             Dim HeaderID As Integer
             Dim Session As clsSELVEVELSession = ExportedComfortSession(env, HeaderID)
+            ' An Addison mandate (1) has no DATEV settings to check.
+            Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = BookkeepingSystemID
+            If BookkeepingSystemID = 1 Then Session.MandateSettings.MandateSettingsRow.DatevProgFolder = ""
             Dim Page As New frmDFBOPExportBalanceHeaders(Session.SELVEVEL.DFBOPExportBalanceHeaders)
 
             Assert.Equal(2, Page.ExportBalance(HeaderID, New Date(2026, 3, 2)))
@@ -330,6 +335,50 @@ Public Class FormsTests
                 Page.txtDatevBeraterNo.Text = ""
                 Page.ValidateChildren()
                 Assert.Equal(35, dekodiUniversal.Messenger.LastMessageID)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddisonSettingsPageShowsTheCodesMessageAlsoWhenShownAgain()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim Page As New frmAddisonSettings(Session.Addison.AddisonSettings)
+            Using Host As Form = Shown(Page)
+                For Visit As Integer = 1 To 2
+                    dekodiUniversal.Messenger.LastMessageID = 0
+                    Page.txtAddisonImportFolder.Text = Path.Combine(env.DataPath, "fehlt")
+                    Page.ValidateChildren()
+                    Assert.Equal(694, dekodiUniversal.Messenger.LastMessageID)
+                    ' The user visits another page and comes back.
+                    Page.Hide()
+                    Page.Show()
+                Next
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOnAnOPShowsTheImportedOPsOfItsDebtor()
+        Using env As New TestEnvironment()
+            Dim Converter As clsSELVEVELBase = env.NewConverter()
+            Converter.CreateMandate(5, "Datev-Mandant")
+            Dim Session As clsSELVEVELSession = Converter.Session
+            DatevImportTests.WriteDatevData(env, Session, {DatevImportTests.OPInRange, DatevImportTests.OPInRange.Replace("10001;", "10002;")}, {DatevImportTests.DebtorInRange})
+            Session.Datev.DatevReader.Read()
+            AddOP(Session, "R1", 119D, "-")
+            Dim Page As New frmSELVEVELOps(Session.SELVEVEL.DFBOPs)
+            Using Host As Form = Shown(Page)
+                GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(Page.DataGridview1, {New DataGridViewCellEventArgs(0, 0)})
+                Application.DoEvents()
+                Dim View As frmDatevOPs = Application.OpenForms.OfType(Of frmDatevOPs).Single()
+                Assert.Equal("Datev-OP-Anzeige Kto-Nr.: 10001", View.Text)
+                Assert.Equal({"R1"}, View.DataGridview1.SelectedRows.Cast(Of DataGridViewRow).Select(Function(Row) Row.Cells("RGNr").Value.ToString))
+                Assert.Equal(1, CType(View.DataGridview1.DataSource, DataView).Count)
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(View, {New KeyEventArgs(Keys.Escape)})
+                Assert.True(View.IsDisposed)
             End Using
         End Using
     End Sub

@@ -33,6 +33,21 @@ Public Class MainTests
     End Sub
 
     <Fact>
+    Public Sub StartSetsASPModeFromTheGeneralSettingOnOrOff()
+        Using env As New TestEnvironment()
+            Using Main As New TestMain()
+                Main.Converter = env.NewConverter()
+                Main.Converter.GeneralSettings.ASPMode = True
+                ' "ASP-Modus beim Start aktivieren" was unticked in the internal functions.
+                Main.Converter.GeneralSettings.GeneralSettingsRow.ActivateASPModeFromStart = False
+                Main.ApplyASPMode()
+                Assert.False(Main.Converter.GeneralSettings.ASPMode)
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MandatesAreCreatedSwitchedAndDeleted()
         Using env As New TestEnvironment()
             Using Main As New TestMain()
@@ -142,6 +157,10 @@ Public Class MainTests
                 Assert.Equal(2, Data.tabAddisonOP.Count)
                 Assert.Equal(2, Data.tabDFBOPs.Count + Data.tabNotSellableAddisonOps.Count)
                 Assert.Equal({"dlgDataStatus"}, Main.Dialogs)
+                ' The status page counts the Addison rows.
+                Dim Info As New frmInfo(Main.Converter.Session)
+                Info.Show()
+                Assert.Equal("2", Info.txtImportedOPCount.Text)
                 Main.CloseProgram()
             End Using
 
@@ -184,6 +203,13 @@ Public Class MainTests
                 Assert.Equal(674, dekodiUniversal.Messenger.LastMessageID)
                 Assert.Equal(2, Session.DataSet.tabAddisonOP.Count)
                 dekodiUniversal.Messenger.AutoAnswer = MsgBoxResult.Yes
+
+                Dim ImportFolder As String = Session.MandateSettings.MandateSettingsRow.AddisonImportFolder
+                Session.MandateSettings.MandateSettingsRow.AddisonImportFolder = Path.Combine(env.DataPath, "fehlt")
+                Assert.False(Main.Import())
+                Assert.Equal(770, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(2, Session.DataSet.tabAddisonOP.Count)
+                Session.MandateSettings.MandateSettingsRow.AddisonImportFolder = ImportFolder
 
                 File.Delete(Path.Combine(Session.MandateSettings.MandateSettingsRow.AddisonImportFolder, "OPExport.csv"))
                 Assert.False(Main.Import())
