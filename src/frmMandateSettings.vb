@@ -215,6 +215,8 @@ Friend Class frmMandateSettings
             ' validation errors are raised again.
             If TypeOf ex Is clsMandateSettings.BookkeepingChangeAbortedByUserExcpetions Then
                 e.Cancel = True
+                ' The combo shows the old system again, as Mono's binding writes its value anyway.
+                Me.ComboBoxBookkeepingSystem.SelectedValue = _MandateSettings.MandateSettingsRow.BookkeepingSystemID
             Else
                 Throw ex
             End If

@@ -92,6 +92,40 @@ Public Class MainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DeclinedBookkeepingChangeKeepsTheSystemAndYesSwitchesIt()
+        Using env As New TestEnvironment(MsgBoxResult.No)
+            Using Main As New TestMain(), Host As New Form()
+                Main.Converter = env.NewConverter()
+                Main.NewMandate(5, "Datev-Mandant")
+                Dim Row As dtsSELVEVELSession.tabMandateSettingsRow = Main.Converter.Session.MandateSettings.MandateSettingsRow
+                ' The tree's page in a window of its own: the main window shows only behind the licence check.
+                Dim Page As frmMandateSettings = CType(Main.Tree.GetNode("frmMandateSettings").Tag, clsMainTreeview.NodeTagInfo).Form
+                Host.Controls.Add(Page)
+                Host.Show()
+                Page.Show()
+                Dim PickAddison As Action =
+                    Sub()
+                        Page.ComboBoxBookkeepingSystem.Focus()
+                        Page.ComboBoxBookkeepingSystem.SelectedValue = 1
+                        Page.ComboBoxFactoringyType.Focus()
+                    End Sub
+
+                PickAddison()
+                Assert.Equal(0, Row.BookkeepingSystemID)
+                Assert.Equal(0, Page.ComboBoxBookkeepingSystem.SelectedValue)
+                Assert.Equal(670, dekodiUniversal.Messenger.LastMessageID)
+                Assert.NotNull(Main.Tree.GetNode("frmDatevSettings"))
+
+                dekodiUniversal.Messenger.AutoAnswer = MsgBoxResult.Yes
+                PickAddison()
+                Assert.Equal(1, Row.BookkeepingSystemID)
+                Assert.NotNull(Main.Tree.GetNode("frmAddisonSettings"))
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>
     ''' An Addison mandate with an obligo, reading from the import folder, and its OP file.
     ''' </summary>
