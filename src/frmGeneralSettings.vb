@@ -107,7 +107,7 @@ Friend Class frmGeneralSettings
 
     If DoValidation Then
 
-      Dim r As clsSELVEVELBase.ValidateResult = _GeneralSettings.Validate(DirectCast(sender, System.Windows.Forms.Control), _ErrorProvider, True)
+      Dim r As clsSELVEVELBase.ValidateResult = _GeneralSettings.Validate(DirectCast(sender, System.Windows.Forms.Control), _ErrorProvider, False)
       ' -1 means valid. Any other ID shows its message and cancels, keeping focus in the field.
       If r.MessageID <> -1 Then
         _Messenger.Message(r.MessageID).Show(r.MsgParams)
@@ -121,7 +121,8 @@ Friend Class frmGeneralSettings
   Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
 
     ' ValidateChildren also checks fields that never had focus. Any failure keeps the dialog open.
-    If ValidateChildren() Then
+    ' On Mono it does not report a failed field, so the values the bindings wrote are checked too.
+    If ValidateChildren() AndAlso _GeneralSettings.Validate(clsSELVEVELBase.ValdiationLevels.Edit).MessageID = -1 Then
       _GeneralSettings.GeneralSettingsRow.AcceptChanges()
       DialogResult = DialogResult.OK
       Close()
@@ -132,6 +133,8 @@ Friend Class frmGeneralSettings
   Private Sub Cancel_Button_Click(sender As Object, e As EventArgs) Handles Cancel_Button.Click
 
     _GeneralSettings.GeneralSettingsRow.RejectChanges()
+    ' Binding again shows the old values, which Mono's validation on closing writes back.
+    SetDataBindings()
     DialogResult = DialogResult.Cancel
 
     Close()

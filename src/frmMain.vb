@@ -499,10 +499,11 @@ Friend Class frmMain
 
     Friend Sub GeneralSettings()
 
-        ShowDialogForm(New frmGeneralSettings(_Converter.GeneralSettings))
+        Dim Dialog As New frmGeneralSettings(_Converter.GeneralSettings)
+        ShowDialogForm(Dialog)
 
-        ' Saving the base also hands timeout and proxy to the web services.
-        _Converter.Save()
+        ' Saving the base also hands timeout and proxy to the web services; Abbrechen saves nothing.
+        If Dialog.DialogResult = DialogResult.OK Then _Converter.Save()
 
     End Sub
 

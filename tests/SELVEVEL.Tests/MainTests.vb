@@ -13,9 +13,16 @@ Public Class MainTests
 
         Friend ReadOnly Dialogs As New List(Of String)
 
+        ''' <summary>Shows the dialogs for a test that answers them itself.</summary>
+        Friend ShowsDialogs As Boolean = False
+
         Protected Overrides Sub ShowDialogForm(Dialog As Form)
             Dialogs.Add(Dialog.Name)
-            Dialog.Dispose()
+            If ShowsDialogs Then
+                MyBase.ShowDialogForm(Dialog)
+            Else
+                Dialog.Dispose()
+            End If
         End Sub
 
     End Class
@@ -121,6 +128,42 @@ Public Class MainTests
                 PickAddison()
                 Assert.Equal(1, Row.BookkeepingSystemID)
                 Assert.NotNull(Main.Tree.GetNode("frmAddisonSettings"))
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GeneralSettingsStayOpenForAWrongValueAndCancelSavesNothing()
+        Using env As New TestEnvironment()
+            Using Main As New TestMain With {.ShowsDialogs = True}, Answerer As New Timer With {.Interval = 300}
+                Main.Converter = env.NewConverter()
+                Main.Converter.Save()
+                Dim BaseFile As String = Path.Combine(env.DataPath, "SELVEVEL.XML")
+                Dim Saved As String = File.ReadAllText(BaseFile)
+                Dim KeptOpen As Boolean = False
+                ' Answers the modal dialog: OK with a port beyond 65535, then Abbrechen.
+                AddHandler Answerer.Tick,
+                    Sub()
+                        Dim Dialog As frmGeneralSettings = Application.OpenForms.OfType(Of frmGeneralSettings).FirstOrDefault()
+                        If Dialog Is Nothing Then Exit Sub
+                        Answerer.Stop()
+                        Try
+                            Dialog.txtProxyPort.Text = "70000"
+                            Dialog.OK_Button.PerformClick()
+                            KeptOpen = Dialog.Visible
+                            Dialog.Cancel_Button.PerformClick()
+                        Finally
+                            If Dialog.Visible Then Dialog.Close()
+                        End Try
+                    End Sub
+                Answerer.Start()
+
+                Main.GeneralSettings()
+                Assert.True(KeptOpen)
+                Assert.Equal(736, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(0, Main.Converter.GeneralSettings.GeneralSettingsRow.ProxyPort)
+                Assert.Equal(Saved, File.ReadAllText(BaseFile))
                 Main.CloseProgram()
             End Using
         End Using
