@@ -40,6 +40,7 @@ Namespace dekodiUniversal
             If _Moving Then Return False
             Dim Manager As CurrencyManager = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, CType(BindingContext(DataSource, DataMember), CurrencyManager))
             Dim View As System.Data.DataView = If(Manager Is Nothing, Nothing, TryCast(Manager.List, System.Data.DataView))
+            _TargetRowIndex = rowIndex
             Dim AddRow As Boolean = View IsNot Nothing AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
             Dim Item As System.ComponentModel.IEditableObject = If(CurrentCell Is Nothing, Nothing, TryCast(CurrentCell.OwningRow.DataBoundItem, System.ComponentModel.IEditableObject))
             If View Is Nothing OrElse Not AddRow AndAlso (Item Is Nothing OrElse Not IsCurrentCellInEditMode) Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
@@ -62,6 +63,68 @@ Namespace dekodiUniversal
             End Try
             Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
         End Function
+
+        ''' <summary>The row the current cell is being moved to.</summary>
+        Private _TargetRowIndex As Integer
+
+        ''' <summary>
+        ''' Raises the row validation events, which Mono's grid never raises, when the current cell
+        ''' leaves its row, after the cell's own validation.
+        ''' </summary>
+        Protected Overrides Sub OnRowLeave(e As DataGridViewCellEventArgs)
+            MyBase.OnRowLeave(e)
+            If e.RowIndex = _TargetRowIndex Then Exit Sub
+            OnRowValidating(New DataGridViewCellCancelEventArgs(e.ColumnIndex, e.RowIndex))
+            OnRowValidated(e)
+        End Sub
+
+        Private _CurrentCellDirty As Boolean
+
+        ''' <summary>
+        ''' Whether the current cell holds an edited value that is not committed yet. Mono's grid never
+        ''' sets it, so it is kept here: typing into the editing control, a check box click and
+        ''' NotifyCurrentCellDirty set it; committing the value, a new edit and the end of the edit
+        ''' clear it.
+        ''' </summary>
+        Public Shadows ReadOnly Property IsCurrentCellDirty As Boolean
+            Get
+                Return _CurrentCellDirty AndAlso IsCurrentCellInEditMode
+            End Get
+        End Property
+
+        Public Overrides Sub NotifyCurrentCellDirty(dirty As Boolean)
+            MyBase.NotifyCurrentCellDirty(dirty)
+            If dirty = IsCurrentCellDirty Then Exit Sub
+            _CurrentCellDirty = dirty
+            OnCurrentCellDirtyStateChanged(EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub OnCellBeginEdit(e As DataGridViewCellCancelEventArgs)
+            _CurrentCellDirty = False
+            MyBase.OnCellBeginEdit(e)
+        End Sub
+
+        Protected Overrides Sub OnEditingControlShowing(e As DataGridViewEditingControlShowingEventArgs)
+            MyBase.OnEditingControlShowing(e)
+            RemoveHandler e.Control.TextChanged, AddressOf EditingControl_TextChanged
+            AddHandler e.Control.TextChanged, AddressOf EditingControl_TextChanged
+        End Sub
+
+        Private Sub EditingControl_TextChanged(sender As Object, e As EventArgs)
+            If IsCurrentCellInEditMode Then NotifyCurrentCellDirty(True)
+        End Sub
+
+        Protected Overrides Sub OnCellContentClick(e As DataGridViewCellEventArgs)
+            MyBase.OnCellContentClick(e)
+            Dim Cell As IDataGridViewEditingCell = TryCast(CurrentCell, IDataGridViewEditingCell)
+            If Cell IsNot Nothing AndAlso Cell.EditingCellValueChanged Then NotifyCurrentCellDirty(True)
+        End Sub
+
+        ''' <summary>Mono's CommitEdit validates the cell and then stores its value.</summary>
+        Protected Overrides Sub OnCellValidated(e As DataGridViewCellEventArgs)
+            NotifyCurrentCellDirty(False)
+            MyBase.OnCellValidated(e)
+        End Sub
 
         Protected Overrides Function CreateRowsInstance() As DataGridViewRowCollection
             Return New BoundRowCollection(Me)

@@ -50,6 +50,23 @@ Public Class FormsTests
         Session.DataSet.tabDFBOPs.AddtabDFBOPsRow(OP)
     End Sub
 
+    ''' <summary>Adds a debtor of the given obligo with every value the debtors page shows.</summary>
+    Private Shared Function AddDebtor(Session As clsSELVEVELSession, KtoNr As Integer, ObligoNr As Integer) As dtsSELVEVELSession.tabSELVEVELDebtorsRow
+        Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = Session.DataSet.tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow
+        With Debtor
+            .KtoNr = KtoNr
+            .SELVEVELObligoNr = ObligoNr
+            .Name = "Muster GmbH"
+            .NettoTage = 30
+            .LimitWunsch = 5000
+            .LimitUeberwachung = 0
+            .LastExportDate = New Date
+            .Reworked = False
+        End With
+        Session.DataSet.tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
+        Return Debtor
+    End Function
+
     ''' <summary>
     ''' Cancels the windows of Windows Forms itself (the print dialog of the Einreichungsliste) that
     ''' open while Body runs, so the test never waits for a user.
@@ -246,7 +263,6 @@ Public Class FormsTests
         Grid.CurrentCell = Grid.Rows(0).Cells(ColumnName)
         Grid.BeginEdit(True)
         Grid.EditingControl.Text = Value
-        Grid.NotifyCurrentCellDirty(True)
         Grid.CurrentCell = Grid.Rows(0).Cells(LeaveTo)
         Return dekodiUniversal.Messenger.LastMessageID
     End Function
@@ -275,6 +291,26 @@ Public Class FormsTests
                 Grid.CancelEdit()
                 Assert.Equal(0, EnterValue(Grid, "SELVEVELCompanyName", "Neue Firma", "OPTo"))
                 Assert.Equal("Neue Firma", Session.DataSet.tabSELVEVELObligos.Single().SELVEVELCompanyName)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DebtorLimitTypedIntoTheGridIsChecked()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = AddDebtor(Session, 10001, 1)
+            AddDebtor(Session, 10002, 1)
+            Dim Page As New frmSELVEVELDebtors(Session.SELVEVEL.SELVEVELDebtors)
+            Using Host As Form = Shown(Page)
+                Dim Grid As DataGridView = Page.DataGridview1
+                ' A limit below 1000 is refused, and leaving the row marks it as faulty.
+                Assert.Equal(53, EnterValue(Grid, "LimitWunsch", "500", "LimitUeberwachung"))
+                Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
+                Assert.True(Debtor.HasErrors)
+                ' The corrected value clears the mark.
+                Assert.Equal(0, EnterValue(Grid, "LimitWunsch", "6000", "LimitUeberwachung"))
+                Assert.False(Debtor.HasErrors)
             End Using
         End Using
     End Sub
