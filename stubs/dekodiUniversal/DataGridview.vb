@@ -31,9 +31,9 @@ Namespace dekodiUniversal
 
         ''' <summary>
         ''' Moves the current cell around two faults of Mono's grid on a bound data view: a pending new
-        ''' row loses itself (entering the new row adds a row to the table at once instead), and a
-        ''' value that moves its row in a sorted view rebuilds the rows under the current cell (the
-        ''' row is committed only after the current cell is let go).
+        ''' row loses itself (entering the new row of an editable list adds a row to the table at once
+        ''' instead), and a value that moves its row in a sorted view rebuilds the rows under the
+        ''' current cell (the row is committed only after the current cell is let go).
         ''' </summary>
         Protected Overrides Function SetCurrentCellAddressCore(columnIndex As Integer, rowIndex As Integer, setAnchorCellAddress As Boolean, validateCurrentCell As Boolean, throughMouseClick As Boolean) As Boolean
             ' The moves of the list while a row is committed or added are ignored.
@@ -41,7 +41,7 @@ Namespace dekodiUniversal
             Dim Manager As CurrencyManager = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, CType(BindingContext(DataSource, DataMember), CurrencyManager))
             Dim View As System.Data.DataView = If(Manager Is Nothing, Nothing, TryCast(Manager.List, System.Data.DataView))
             _TargetRowIndex = rowIndex
-            Dim AddRow As Boolean = View IsNot Nothing AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
+            Dim AddRow As Boolean = View IsNot Nothing AndAlso Not Me.ReadOnly AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
             Dim Item As System.ComponentModel.IEditableObject = If(CurrentCell Is Nothing, Nothing, TryCast(CurrentCell.OwningRow.DataBoundItem, System.ComponentModel.IEditableObject))
             If View Is Nothing OrElse Not AddRow AndAlso (Item Is Nothing OrElse Not IsCurrentCellInEditMode) Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
             Dim Target As System.Data.DataRow = If(AddRow OrElse rowIndex < 0, Nothing, TryCast(Rows(rowIndex).DataBoundItem, System.Data.DataRowView)?.Row)
@@ -63,6 +63,14 @@ Namespace dekodiUniversal
             End Try
             Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
         End Function
+
+        ''' <summary>
+        ''' Mono's grid adds a pending row to the list here whenever the current cell enters the new
+        ''' row, also in a read-only grid and when the grid moves there itself after a row was removed.
+        ''' The row a user adds is added in SetCurrentCellAddressCore instead.
+        ''' </summary>
+        Protected Overrides Sub OnUserAddedRow(e As DataGridViewRowEventArgs)
+        End Sub
 
         ''' <summary>The row the current cell is being moved to.</summary>
         Private _TargetRowIndex As Integer

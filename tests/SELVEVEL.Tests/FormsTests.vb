@@ -316,6 +316,19 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub EnteringTheLastRowOfAReadOnlyListAddsNoRow()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 0)
+            Dim Page As New frmDatevOPs(Session.Datev.DatevOps, False, 0, "")
+            Using Host As Form = Shown(Page)
+                ' The empty list shows only its empty last row.
+                Page.DataGridview1.CurrentCell = Page.DataGridview1.Rows(0).Cells("OPKtoNr")
+            End Using
+            Assert.Empty(Session.DataSet.tabDatevOP)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnAccountTypedIntoTheNewRowIsAddedOnce()
         Using env As New TestEnvironment()
             Dim Session As clsSELVEVELSession = NewSession(env, 1)
