@@ -121,6 +121,8 @@ Friend Class frmSELVEVELObligos
         Dim ObligoRow As dtsSELVEVELSession.tabSELVEVELObligosRow = _SELVEVELObligos.Parent.Parent.DataSet.tabSELVEVELObligos.FindBySELVEVELObligoNr(ObligoNo)
         If ObligoRow IsNot Nothing Then
             ObligoRow.Delete()
+            ' Removed for good: the balance export reads every row of the table.
+            ObligoRow.Table.AcceptChanges()
         End If
         Return True
     End Function

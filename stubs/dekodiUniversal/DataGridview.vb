@@ -32,8 +32,9 @@ Namespace dekodiUniversal
         ''' <summary>
         ''' Moves the current cell around two faults of Mono's grid on a bound data view: a pending new
         ''' row loses itself (entering the new row of an editable list adds a row to the table at once
-        ''' instead), and a value that moves its row in a sorted view rebuilds the rows under the
-        ''' current cell (the row is committed only after the current cell is let go).
+        ''' instead, but not while the grid's rows still hold a row removed from the list), and a
+        ''' value that moves its row in a sorted view rebuilds the rows under the current cell (the
+        ''' row is committed only after the current cell is let go).
         ''' </summary>
         Protected Overrides Function SetCurrentCellAddressCore(columnIndex As Integer, rowIndex As Integer, setAnchorCellAddress As Boolean, validateCurrentCell As Boolean, throughMouseClick As Boolean) As Boolean
             ' The moves of the list while a row is committed or added are ignored.
@@ -41,7 +42,7 @@ Namespace dekodiUniversal
             Dim Manager As CurrencyManager = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, CType(BindingContext(DataSource, DataMember), CurrencyManager))
             Dim View As System.Data.DataView = If(Manager Is Nothing, Nothing, TryCast(Manager.List, System.Data.DataView))
             _TargetRowIndex = rowIndex
-            Dim AddRow As Boolean = View IsNot Nothing AndAlso Not Me.ReadOnly AndAlso rowIndex = NewRowIndex AndAlso rowIndex >= View.Count
+            Dim AddRow As Boolean = View IsNot Nothing AndAlso Not Me.ReadOnly AndAlso rowIndex = NewRowIndex AndAlso rowIndex = View.Count
             Dim Item As System.ComponentModel.IEditableObject = If(CurrentCell Is Nothing, Nothing, TryCast(CurrentCell.OwningRow.DataBoundItem, System.ComponentModel.IEditableObject))
             If View Is Nothing OrElse Not AddRow AndAlso (Item Is Nothing OrElse Not IsCurrentCellInEditMode) Then Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
             Dim Target As System.Data.DataRow = If(AddRow OrElse rowIndex < 0, Nothing, TryCast(Rows(rowIndex).DataBoundItem, System.Data.DataRowView)?.Row)

@@ -233,24 +233,29 @@ Public Class FormsTests
     <Fact>
     Public Sub DeletingAnObligoDeletesItsDebtorsAndIncludedAccounts()
         Using env As New TestEnvironment()
-            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim HeaderID As Integer
+            Dim Session As clsSELVEVELSession = ExportedComfortSession(env, HeaderID)
             With Session.DataSet
                 .tabSELVEVELObligos.AddtabSELVEVELObligosRow(2, "EUR", "Zweites Obligo", 1361, New Date(2000, 1, 1), New Date(2050, 12, 31))
                 .tabIncludedAccounts.AddtabIncludedAccountsRow(10001, 1, "Inland")
                 .tabIncludedAccounts.AddtabIncludedAccountsRow(20001, 2, "Ausland")
-                Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = .tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow
-                Debtor.KtoNr = 10001
-                Debtor.SELVEVELObligoNr = 1
-                Debtor.Name = "Muster GmbH"
-                .tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
+                AddDebtor(Session, 20001, 2)
+                ' As read from the mandate file.
+                .AcceptChanges()
             End With
             Dim Page As New frmSELVEVELObligos(Session.SELVEVEL.SELVEVELObligos)
+            Using Host As Form = Shown(Page)
+                ' After the delete of the last row the grid moves into its empty new row.
+                Page.DataGridview1.CurrentCell = Page.DataGridview1.Rows(1).Cells("SELVEVELCompanyName")
+                Assert.True(Page.DeleteObligo(2))
+            End Using
 
-            Assert.True(Page.DeleteObligo(1))
-            Assert.Equal(2, Session.SELVEVEL.SELVEVELObligos.SELVEVELObligosView.Cast(Of DataRowView).Single()("SELVEVELObligoNr"))
+            Assert.Equal(1, Session.DataSet.tabSELVEVELObligos.Single().SELVEVELObligoNr)
             Assert.Empty(Session.DataSet.tabSELVEVELDebtors)
-            Assert.Equal(20001, Session.IncludedAccounts.IncludedAccountsView.Cast(Of DataRowView).Single()("IncludedAccountNo"))
+            Assert.Equal(10001, Session.IncludedAccounts.IncludedAccountsView.Cast(Of DataRowView).Single()("IncludedAccountNo"))
             Assert.Empty(Session.DataSet.tabDFBOPs)
+            Dim Balance As New frmDFBOPExportBalanceHeaders(Session.SELVEVEL.DFBOPExportBalanceHeaders)
+            Assert.Equal(2, Balance.ExportBalance(HeaderID, New Date(2026, 3, 2)))
         End Using
     End Sub
 
