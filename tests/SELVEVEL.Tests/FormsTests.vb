@@ -50,6 +50,23 @@ Public Class FormsTests
         Session.DataSet.tabDFBOPs.AddtabDFBOPsRow(OP)
     End Sub
 
+    ''' <summary>Adds a debtor of the given obligo with every value the debtors page shows.</summary>
+    Private Shared Function AddDebtor(Session As clsSELVEVELSession, KtoNr As Integer, ObligoNr As Integer) As dtsSELVEVELSession.tabSELVEVELDebtorsRow
+        Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = Session.DataSet.tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow
+        With Debtor
+            .KtoNr = KtoNr
+            .SELVEVELObligoNr = ObligoNr
+            .Name = "Muster GmbH"
+            .NettoTage = 30
+            .LimitWunsch = 5000
+            .LimitUeberwachung = 0
+            .LastExportDate = New Date
+            .Reworked = False
+        End With
+        Session.DataSet.tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
+        Return Debtor
+    End Function
+
     ''' <summary>
     ''' Cancels the windows of Windows Forms itself (the print dialog of the Einreichungsliste) that
     ''' open while Body runs, so the test never waits for a user.
@@ -221,24 +238,29 @@ Public Class FormsTests
     <Fact>
     Public Sub DeletingAnObligoDeletesItsDebtorsAndIncludedAccounts()
         Using env As New TestEnvironment()
-            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim HeaderID As Integer
+            Dim Session As clsSELVEVELSession = ExportedComfortSession(env, HeaderID)
             With Session.DataSet
                 .tabSELVEVELObligos.AddtabSELVEVELObligosRow(2, "EUR", "Zweites Obligo", 1361, New Date(2000, 1, 1), New Date(2050, 12, 31))
                 .tabIncludedAccounts.AddtabIncludedAccountsRow(10001, 1, "Inland")
                 .tabIncludedAccounts.AddtabIncludedAccountsRow(20001, 2, "Ausland")
-                Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = .tabSELVEVELDebtors.NewtabSELVEVELDebtorsRow
-                Debtor.KtoNr = 10001
-                Debtor.SELVEVELObligoNr = 1
-                Debtor.Name = "Muster GmbH"
-                .tabSELVEVELDebtors.AddtabSELVEVELDebtorsRow(Debtor)
+                AddDebtor(Session, 20001, 2)
+                ' As read from the mandate file.
+                .AcceptChanges()
             End With
             Dim Page As New frmSELVEVELObligos(Session.SELVEVEL.SELVEVELObligos)
+            Using Host As Form = Shown(Page)
+                ' After the delete of the last row the grid moves into its empty new row.
+                Page.DataGridview1.CurrentCell = Page.DataGridview1.Rows(1).Cells("SELVEVELCompanyName")
+                Assert.True(Page.DeleteObligo(2))
+            End Using
 
-            Assert.True(Page.DeleteObligo(1))
-            Assert.Equal(2, Session.SELVEVEL.SELVEVELObligos.SELVEVELObligosView.Cast(Of DataRowView).Single()("SELVEVELObligoNr"))
+            Assert.Equal(1, Session.DataSet.tabSELVEVELObligos.Single().SELVEVELObligoNr)
             Assert.Empty(Session.DataSet.tabSELVEVELDebtors)
-            Assert.Equal(20001, Session.IncludedAccounts.IncludedAccountsView.Cast(Of DataRowView).Single()("IncludedAccountNo"))
+            Assert.Equal(10001, Session.IncludedAccounts.IncludedAccountsView.Cast(Of DataRowView).Single()("IncludedAccountNo"))
             Assert.Empty(Session.DataSet.tabDFBOPs)
+            Dim Balance As New frmDFBOPExportBalanceHeaders(Session.SELVEVEL.DFBOPExportBalanceHeaders)
+            Assert.Equal(2, Balance.ExportBalance(HeaderID, New Date(2026, 3, 2)))
         End Using
     End Sub
 
@@ -251,7 +273,6 @@ Public Class FormsTests
         Grid.CurrentCell = Grid.Rows(0).Cells(ColumnName)
         Grid.BeginEdit(True)
         Grid.EditingControl.Text = Value
-        Grid.NotifyCurrentCellDirty(True)
         Grid.CurrentCell = Grid.Rows(0).Cells(LeaveTo)
         Return dekodiUniversal.Messenger.LastMessageID
     End Function
@@ -281,6 +302,39 @@ Public Class FormsTests
                 Assert.Equal(0, EnterValue(Grid, "SELVEVELCompanyName", "Neue Firma", "OPTo"))
                 Assert.Equal("Neue Firma", Session.DataSet.tabSELVEVELObligos.Single().SELVEVELCompanyName)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DebtorLimitTypedIntoTheGridIsChecked()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 1)
+            Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = AddDebtor(Session, 10001, 1)
+            AddDebtor(Session, 10002, 1)
+            Dim Page As New frmSELVEVELDebtors(Session.SELVEVEL.SELVEVELDebtors)
+            Using Host As Form = Shown(Page)
+                Dim Grid As DataGridView = Page.DataGridview1
+                ' A limit below 1000 is refused, and leaving the row marks it as faulty.
+                Assert.Equal(53, EnterValue(Grid, "LimitWunsch", "500", "LimitUeberwachung"))
+                Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
+                Assert.True(Debtor.HasErrors)
+                ' The corrected value clears the mark.
+                Assert.Equal(0, EnterValue(Grid, "LimitWunsch", "6000", "LimitUeberwachung"))
+                Assert.False(Debtor.HasErrors)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnteringTheLastRowOfAReadOnlyListAddsNoRow()
+        Using env As New TestEnvironment()
+            Dim Session As clsSELVEVELSession = NewSession(env, 0)
+            Dim Page As New frmDatevOPs(Session.Datev.DatevOps, False, 0, "")
+            Using Host As Form = Shown(Page)
+                ' The empty list shows only its empty last row.
+                Page.DataGridview1.CurrentCell = Page.DataGridview1.Rows(0).Cells("OPKtoNr")
+            End Using
+            Assert.Empty(Session.DataSet.tabDatevOP)
         End Using
     End Sub
 
