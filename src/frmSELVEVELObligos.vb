@@ -122,7 +122,7 @@ Friend Class frmSELVEVELObligos
         If ObligoRow IsNot Nothing Then
             ObligoRow.Delete()
             ' Removed for good: the balance export reads every row of the table.
-            ObligoRow.Table.AcceptChanges()
+            ObligoRow.AcceptChanges()
         End If
         Return True
     End Function
