@@ -258,10 +258,12 @@ Friend Class frmSELVEVELOps
     Private Sub DataGridview1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridview1.CellDoubleClick
         Dim OP As DataRowView = If(e.RowIndex < 0, Nothing, TryCast(DataGridview1.Rows(e.RowIndex).DataBoundItem, DataRowView))
         If OP Is Nothing Then Exit Sub
+        Dim Debtor As Integer = CInt(OP("DebitorenKontoNr"))
+        Dim RgNr As String = OP("Beleg_Nr_Original").ToString
         If _Session.MandateSettings.MandateSettingsRow.BookkeepingSystemID = 1 Then
-            Call New frmAddisonOPs(_Session.Addison.AddisonOPs, True, CInt(OP("DebitorenKontoNr")), OP("Beleg_Nr_Original").ToString).Show()
+            Call New frmAddisonOPs(_Session.Addison.AddisonOPs, True, Debtor, RgNr).Show()
         Else
-            Call New frmDatevOPs(_Session.Datev.DatevOps, True, CInt(OP("DebitorenKontoNr")), OP("Beleg_Nr_Original").ToString).Show()
+            Call New frmDatevOPs(_Session.Datev.DatevOps, True, Debtor, RgNr).Show()
         End If
     End Sub
 
