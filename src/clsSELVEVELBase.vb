@@ -189,7 +189,7 @@ Friend Class clsSELVEVELBase
             .tabOperatorInfos.AddtabOperatorInfosRow(5, "beginnt mit", True)
             .tabOperatorInfos.AddtabOperatorInfosRow(6, "endet mit", True)
             .tabOperatorInfos.AddtabOperatorInfosRow(7, "ist gleich", True)
-            .tabOperatorInfos.AddtabOperatorInfosRow(8, "ist nicht leer", True)
+            .tabOperatorInfos.AddtabOperatorInfosRow(8, "ist nicht gleich", True)
 
             .tabDebtorNoCutDirections.AddtabDebtorNoCutDirectionsRow(DebtorNoCutDirection.FromLeft, "von links")
             .tabDebtorNoCutDirections.AddtabDebtorNoCutDirectionsRow(DebtorNoCutDirection.FromRight, "von rechts")

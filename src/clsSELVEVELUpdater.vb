@@ -800,7 +800,7 @@ Friend Class clsSELVEVELUpdater
 
             NewRow = Table.NewRow
             NewRow("ID") = 8
-            NewRow("OperatorText") = "ist nicht leer"
+            NewRow("OperatorText") = "ist nicht gleich"
             NewRow("OperatorValueRequired") = "true"
             Table.Rows.Add(NewRow)
 
@@ -891,7 +891,7 @@ Friend Class clsSELVEVELUpdater
                 ' step is rolled back.
                 If CBool(Row("ExcludeInfoInhalt10")) = True Then
                     Row("UseDatevFields") = "true"
-                    Row("DatevFieldName") = "InfoInhalt10"
+                    Row("DatevFieldName") = "Infoinhalt10"
                     Row("DatevFieldUseMode") = clsDatevDebtors.DatevFieldUseMode.Exclude
                     Row("DatevFieldOperator") = "ist gleich"
                     Row("DatevFieldValue") = "10"
@@ -1103,8 +1103,8 @@ Friend Class clsSELVEVELUpdater
                     Row("Faelligkeit") = "0001-01-01T00:00:00+01:00"
 
                     ' Expects year, month and day as eight characters: 20180315 becomes
-                    ' 2018-03-15T00:00:00+02:00. Any other non-empty length throws, which fails
-                    ' this step for all clients.
+                    ' 2018-03-15T00:00:00, read back as that day at 00:00 local time. Any other
+                    ' non-empty length throws, which fails this step for all clients.
                     If Faelligkeit.Length > 0 AndAlso Faelligkeit <> "0000" Then
                         If Faelligkeit.Length <> 8 Then
                             Throw New ApplicationException("Fehler bei der Aufbereitung des Datev-Fälligkeitsdatums")
@@ -1113,7 +1113,7 @@ Friend Class clsSELVEVELUpdater
                             Dim Month As String = Faelligkeit.Substring(4, 2)
                             Dim Day As String = Faelligkeit.Substring(6, 2)
 
-                            Row("Faelligkeit") = Year & "-" & Month & "-" & Day & "T00:00:00+02:00"
+                            Row("Faelligkeit") = Year & "-" & Month & "-" & Day & "T00:00:00"
                         End If
                     End If
                 Next

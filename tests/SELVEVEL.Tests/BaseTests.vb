@@ -44,7 +44,7 @@ Public Class BaseTests
     End Sub
 
     <Theory>
-    <InlineData("true", "false", "InfoInhalt10")>
+    <InlineData("true", "false", "Infoinhalt10")>
     <InlineData("false", "true", "AnsprechpKunde")>
     Public Sub StartOnOldBaseFileUpdatesBaseAndMandateFiles(ExcludeInfoInhalt10 As String, ExcludeAccountAnsprechpKund As String, DatevFieldName As String)
         Using env As New TestEnvironment()
@@ -68,6 +68,7 @@ Public Class BaseTests
                 "<SetDeleteFlagIfDebtorDoesNotExist>false</SetDeleteFlagIfDebtorDoesNotExist><UseBookkeepingSystemLimit>false</UseBookkeepingSystemLimit><DeleteOldSELVEVELExportFiles>false</DeleteOldSELVEVELExportFiles>" &
                 "<BookStornosAlwaysAsCreditItem>false</BookStornosAlwaysAsCreditItem><ExcludeAccountSortierschluessel>0</ExcludeAccountSortierschluessel><SELVEVELFactoringTypeID>0</SELVEVELFactoringTypeID>" &
                 "<ExcludeInfoInhalt10>" & ExcludeInfoInhalt10 & "</ExcludeInfoInhalt10><ExcludeAccountAnsprechpKund>" & ExcludeAccountAnsprechpKund & "</ExcludeAccountAnsprechpKund></tabMandateSettings>" &
+                "<tabDatevOP><ID>1</ID><Faelligkeit>20140110</Faelligkeit></tabDatevOP><tabDatevOP><ID>2</ID><Faelligkeit>20140710</Faelligkeit></tabDatevOP>" &
                 "</dtsSELVEVELSession>")
 
             Using Converter As clsSELVEVELBase = env.NewConverter()
@@ -83,11 +84,14 @@ Public Class BaseTests
                     Assert.Equal(1, .DebtorNoCutDirection)
                     Assert.Equal(1, .FinancialYearBeginMonth)
                 End With
+                ' Old due dates keep their day in winter and summer.
+                Assert.Equal({New Date(2014, 1, 10), New Date(2014, 7, 10)}, Converter.Session.DataSet.tabDatevOP.Select(Function(OP) OP.Faelligkeit))
                 ' The Datev page of the updated mandate opens with the rule's operator chosen, and
                 ' an operator the program does not know is reported as 797.
                 Dim Page As New frmDatevSettings(Converter.Session.Datev.DatevSettings)
                 Page.Show()
                 Assert.Equal("ist gleich", Page.ComboBoxDatevFieldOperator.SelectedValue)
+                Assert.Equal(DatevFieldName, Page.ComboBoxDatevFieldName.SelectedItem)
                 Converter.Session.MandateSettings.MandateSettingsRow.DatevFieldOperator = "gleich"
                 Assert.Equal(797, Converter.Session.Datev.DatevSettings.Validate(Page.txtDatevFieldValue, New ErrorProvider(), False).MessageID)
             End Using

@@ -12,7 +12,7 @@ Public Class DatevImportTests
     ''' <summary>A debtor of account 10001 (obligo 1 in the contact field, 30 due days).</summary>
     Friend Shared ReadOnly DebtorInRange As String = DebtorLine(10001, "Muster GmbH")
 
-    Private Shared Function DebtorLine(Account As Integer, Name As String) As String
+    Private Shared Function DebtorLine(Account As Integer, Name As String, Optional Infoinhalt10 As String = Nothing) As String
         ' Text fields are quoted as in DATEV's export; the export program fills up the fields after 110.
         Dim Fields As String() = Enumerable.Repeat("""""", 110).ToArray
         Fields(0) = Account.ToString
@@ -26,6 +26,10 @@ Public Class DatevImportTests
         Fields(101) = """O=1"""
         Fields(107) = "0"
         Fields(109) = "30"
+        If Infoinhalt10 IsNot Nothing Then
+            ReDim Preserve Fields(145)
+            Fields(145) = """" & Infoinhalt10 & """"
+        End If
         Return String.Join(";", Fields)
     End Function
 
@@ -107,6 +111,27 @@ Public Class DatevImportTests
             Assert.Equal("", Session.DataSet.tabDatevDebtors.Single().EGUStID)
             Assert.Equal("", Session.DataSet.tabSELVEVELDebtors.Single().UStIdentNo)
             Assert.Equal(1, Session.DataSet.tabSELVEVELDebtors.Single().SELVEVELObligoNr)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NotEqualRuleNeedsAValueAndExcludesTheDebtorsItMatches()
+        Using env As New TestEnvironment()
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {DebtorLine(10001, "Muster GmbH", "10"), DebtorLine(10002, "Fremd AG", "20")})
+            With Session.MandateSettings.MandateSettingsRow
+                .UseDatevFields = True
+                .DatevFieldName = "Infoinhalt10"
+                .DatevFieldUseMode = SELVEVEL.clsDatevDebtors.DatevFieldUseMode.Exclude
+                .DatevFieldOperator = "ist nicht gleich"
+                .DatevFieldValue = ""
+            End With
+            Assert.Equal(796, Session.Datev.DatevSettings.Validate(SELVEVEL.clsSELVEVELBase.ValdiationLevels.Import).MessageID)
+
+            Session.MandateSettings.MandateSettingsRow.DatevFieldValue = "10"
+            Session.Datev.DatevReader.Read()
+            Session.Datev.DatevTransformer.TransformDebtors()
+
+            Assert.Equal("Muster GmbH", Session.DataSet.tabSELVEVELDebtors.Single().Name)
         End Using
     End Sub
 
