@@ -135,6 +135,28 @@ Namespace dekodiUniversal
             MyBase.OnCellValidated(e)
         End Sub
 
+        Protected Overrides Sub OnColumnAdded(e As DataGridViewColumnEventArgs)
+            If e.Column.CellTemplate IsNot Nothing AndAlso e.Column.CellTemplate.GetType() Is GetType(DataGridViewTextBoxCell) Then e.Column.CellTemplate = New BoundTextBoxCell()
+            MyBase.OnColumnAdded(e)
+        End Sub
+
+        ''' <summary>
+        ''' A text box cell whose value, when its bound column cannot store it, goes to the grid's
+        ''' DataError event, as on Windows; Mono's grid throws it out of the cell's Value setter.
+        ''' </summary>
+        Private Class BoundTextBoxCell
+            Inherits DataGridViewTextBoxCell
+
+            Protected Overrides Function SetValue(rowIndex As Integer, value As Object) As Boolean
+                Try
+                    Return MyBase.SetValue(rowIndex, value)
+                Catch ex As Exception
+                    DirectCast(DataGridView, DataGridview).OnDataError(True, New DataGridViewDataErrorEventArgs(ex, ColumnIndex, rowIndex, DataGridViewDataErrorContexts.Commit))
+                    Return False
+                End Try
+            End Function
+        End Class
+
         Protected Overrides Function CreateRowsInstance() As DataGridViewRowCollection
             Return New BoundRowCollection(Me)
         End Function

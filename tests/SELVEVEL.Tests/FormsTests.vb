@@ -321,6 +321,15 @@ Public Class FormsTests
                 ' The corrected value clears the mark.
                 Assert.Equal(0, EnterValue(Grid, "LimitWunsch", "6000", "LimitUeberwachung"))
                 Assert.False(Debtor.HasErrors)
+                ' Leaving the valid row goes to the row chosen and keeps the shown export date.
+                Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
+                Assert.Equal(1, Grid.CurrentCell.RowIndex)
+                Assert.Equal(New Date, Debtor.LastExportDate)
+                ' The row check still runs: a monitored limit above the desired one gives 716.
+                EnterValue(Grid, "LimitWunsch", "8000", "LimitUeberwachung")
+                EnterValue(Grid, "LimitUeberwachung", "9000", "LimitWunsch")
+                Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
+                Assert.Equal(716, dekodiUniversal.Messenger.LastMessageID)
             End Using
         End Using
     End Sub
