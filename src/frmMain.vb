@@ -23,6 +23,13 @@ Friend Class frmMain
     ''' </summary>
     Private _ShownForm As Form = Nothing
 
+    ''' <summary>
+    ''' Mono's step that does a form's postponed checks, or Nothing on a runtime without it. A box
+    ''' left for a control that causes no check, such as a folder button, is checked later; Mono
+    ''' keeps that check in the page form itself, so focus moving to the tree does not do it.
+    ''' </summary>
+    Private Shared ReadOnly _DoPostponedChecks As Reflection.MethodInfo = GetType(ContainerControl).GetMethod("PerformValidation", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
 #Region "Start"
 
     ''' <summary>
@@ -221,7 +228,11 @@ Friend Class frmMain
 
         Dim TagInfo As clsMainTreeview.NodeTagInfo = CType(e.Node.Tag, clsMainTreeview.NodeTagInfo)
 
-        If _ShownForm IsNot Nothing AndAlso Not _ShownForm.IsDisposed Then _ShownForm.Hide()
+        If _ShownForm IsNot Nothing AndAlso Not _ShownForm.IsDisposed Then
+            ' Done while the page is still shown, so its handlers check the value and it is written.
+            If _DoPostponedChecks IsNot Nothing Then _DoPostponedChecks.Invoke(_ShownForm, {_ShownForm, False, New ArrayList, Nothing})
+            _ShownForm.Hide()
+        End If
         _ShownForm = Nothing
 
         ' Header nodes have no form and show nothing.

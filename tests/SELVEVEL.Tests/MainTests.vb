@@ -302,4 +302,40 @@ Public Class MainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PageShownAgainChecksAndWritesItsFirstBoxWhenLeft()
+        Using env As New TestEnvironment()
+            Using Main As TestMain = NewAddisonMain(env), Host As New Form()
+                ' The tree and its panel in a window of their own: the main window shows only behind the licence check.
+                Host.Controls.Add(Main.SplitContainerMain)
+                Host.Show()
+                Dim Page As frmAddisonSettings = CType(Main.Tree.GetNode("frmAddisonSettings").Tag, clsMainTreeview.NodeTagInfo).Form
+                ' A click on a node: the tree takes the focus, then the node is selected.
+                Dim Click As Action(Of String) =
+                    Sub(FormName)
+                        Main.Tree.Focus()
+                        Main.Tree.SelectedNode = Main.Tree.GetNode(FormName)
+                    End Sub
+                Click("frmAddisonSettings")
+                Click("frmMandateSettings")
+                Click("frmAddisonSettings")
+
+                Dim Missing As String = Path.Combine(env.DataPath, "fehlt")
+                Page.txtAddisonImportFolder.Focus()
+                Page.txtAddisonImportFolder.Text = Missing
+                ' Tab moves to the folder button, which causes no check.
+                Page.SelectNextControl(Page.ActiveControl, True, True, True, True)
+                Assert.Same(Page.btnSelectAddisonImportFolder, Page.ActiveControl)
+                Click("frmMandateSettings")
+                Assert.Equal(694, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(Missing, Main.Converter.Session.MandateSettings.MandateSettingsRow.AddisonImportFolder)
+                ' Shown again, the page checks nothing late.
+                dekodiUniversal.Messenger.LastMessageID = 0
+                Click("frmAddisonSettings")
+                Assert.Equal(0, dekodiUniversal.Messenger.LastMessageID)
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
 End Class
