@@ -310,10 +310,12 @@ Public Class FormsTests
         Using env As New TestEnvironment()
             Dim Session As clsSELVEVELSession = NewSession(env, 1)
             Dim Debtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = AddDebtor(Session, 10001, 1)
+            Debtor.LastExportDate = New Date(2026, 12, 5, 9, 30, 15)
             AddDebtor(Session, 10002, 1)
             Dim Page As New frmSELVEVELDebtors(Session.SELVEVEL.SELVEVELDebtors)
             Using Host As Form = Shown(Page)
                 Dim Grid As DataGridView = Page.DataGridview1
+                Page.ToolStripButtonRemoveFilter.PerformClick()
                 ' A limit below 1000 is refused, and leaving the row marks it as faulty.
                 Assert.Equal(53, EnterValue(Grid, "LimitWunsch", "500", "LimitUeberwachung"))
                 Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
@@ -321,15 +323,18 @@ Public Class FormsTests
                 ' The corrected value clears the mark.
                 Assert.Equal(0, EnterValue(Grid, "LimitWunsch", "6000", "LimitUeberwachung"))
                 Assert.False(Debtor.HasErrors)
-                ' Leaving the valid row goes to the row chosen and keeps the shown export date.
+                ' Leaving the valid row goes to the row chosen and keeps the shown export date,
+                ' read with the German day and month.
                 Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
                 Assert.Equal(1, Grid.CurrentCell.RowIndex)
-                Assert.Equal(New Date, Debtor.LastExportDate)
+                Assert.Equal(New Date(2026, 12, 5, 9, 30, 0), Debtor.LastExportDate)
                 ' The row check still runs: a monitored limit above the desired one gives 716.
                 EnterValue(Grid, "LimitWunsch", "8000", "LimitUeberwachung")
                 EnterValue(Grid, "LimitUeberwachung", "9000", "LimitWunsch")
                 Grid.CurrentCell = Grid.Rows(1).Cells("LimitWunsch")
                 Assert.Equal(716, dekodiUniversal.Messenger.LastMessageID)
+                ' The row not yet exported, left again and again, keeps its empty export date.
+                Assert.Equal(New Date, Session.DataSet.tabSELVEVELDebtors.Single(Function(d) d.KtoNr = 10002).LastExportDate)
             End Using
         End Using
     End Sub
