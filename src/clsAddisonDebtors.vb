@@ -27,7 +27,7 @@ Friend Class clsAddisonDebtors
       _Addison.Parent.DataSet.tabAddisonDebtors.Count > 0 Then
       Try
         ' Any exception from Compute is swallowed, and the result stays False.
-        If CInt(_Addison.Parent.DataSet.tabAddisonDebtors.Compute("Count", "KtoNr=" & DebtorNo.ToString)) > 0 Then
+        If CInt(_Addison.Parent.DataSet.tabAddisonDebtors.Compute("Count(KtoNr)", "KtoNr=" & DebtorNo.ToString)) > 0 Then
           r = True
         End If
       Catch ex As Exception
