@@ -68,11 +68,11 @@ Friend Class clsAddisonDebtorsNotSellable
           drW.Delete()
         Next
       End Using
-      _Session.DataSet.tabNotSellableAddisonDebtors.AcceptChanges()
+      _Session.DataSet.tabNotSellableAddisonOps.AcceptChanges()
       ' Every read of drNSAD's fields comes before this line. A deleted row throws when its
       ' fields are read.
       drNSAD.Delete()
-      _Session.DataSet.tabAddisonDebtors.AcceptChanges()
+      _Session.DataSet.tabNotSellableAddisonDebtors.AcceptChanges()
     End If
   End Sub
 

@@ -120,9 +120,9 @@ Friend Class clsDatevDebtorsNotSellable
                 Next
             End Using
 
-            Me._Session.DataSet.tabNotSellableDatevDebtors.AcceptChanges()
+            Me._Session.DataSet.tabNotSellableDatevOPs.AcceptChanges()
             dr.Delete()
-            Me._Session.DataSet.tabDatevDebtors.AcceptChanges()
+            Me._Session.DataSet.tabNotSellableDatevDebtors.AcceptChanges()
         End If
 
     End Sub
