@@ -43,9 +43,9 @@ Friend Class clsAddisonOPsNotSellable
             r.AcceptChanges()
         Next
 
-        ' Every debtor row with HasError=True gets the same message text. One such row is
+        ' Every open-item row with HasError=True gets the same message text. One such row is
         ' enough to set MessageID 769 for the whole result.
-        Using fehlerView As New DataView(_Session.DataSet.tabNotSellableAddisonDebtors, "HasError=True", "", DataViewRowState.CurrentRows)
+        Using fehlerView As New DataView(_Session.DataSet.tabNotSellableAddisonOps, "HasError=True", "", DataViewRowState.CurrentRows)
 
             For Each rv As DataRowView In fehlerView
                 With rv.Row
