@@ -311,6 +311,8 @@ Friend Class clsAddisonReader
                     ' Cleared only after a complete record, so that a partial line keeps
                     ' accumulating.
                     zeile = ""
+                ElseIf Values.Length > Header.Length Then
+                    Throw New AddisonCSVLineErrorException("Zu viele Felder.")
                 End If
             Loop
 
