@@ -258,10 +258,12 @@ Friend Class clsAddisonTransformer
                 If OPIsInvalid = False Then
                     Exit For
                 End If
+            Next
+            If OPIsInvalid Then
                 OPInvalidDescription = "Konten sind nicht in der Konteneinschlussliste"
                 SetInvalid(AddisonOP, -1, OPInvalidDescription, False)
                 AddisonOP.IsValid = False
-            Next
+            End If
         End If
 
         ' Any row whose account or counter account is on the knock list excludes the OP.
@@ -308,7 +310,7 @@ Friend Class clsAddisonTransformer
                         End If
                     End Using
                     If OPIsInvalid = False Then
-                        Using currentDebtorView As New DataView(_Session.DataSet.tabSELVEVELDebtors, "KtoNr=" & currentRow.OPKtoNr.ToString, "", DataViewRowState.CurrentRows)
+                        Using currentDebtorView As New DataView(_Session.DataSet.tabSELVEVELDebtors, "KtoNr=" & clsUniversal.CutDebtorNo(currentRow.OPKtoNr, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection).ToString, "", DataViewRowState.CurrentRows)
                             If currentDebtorView IsNot Nothing AndAlso currentDebtorView.Count > 0 Then
                                 Dim currentDebitor As tabSELVEVELDebtorsRow = currentDebtorView.Item(0).Row
                                 DebtorContained = True
@@ -409,7 +411,6 @@ Friend Class clsAddisonTransformer
                 If OPIsInvalid AndAlso _Addison.AddisonSettings.MandateSettingsRow.ScontoAccount > 0 Then
                     If currentRow.GegenKto = _Addison.AddisonSettings.MandateSettingsRow.ScontoAccount Then
                         OPIsInvalid = False
-                        Exit For
                     End If
                 End If
                 If OPIsInvalid = False Then
@@ -535,7 +536,7 @@ Friend Class clsAddisonTransformer
                 If foundSELVEVELObligos IsNot Nothing AndAlso foundSELVEVELObligos.Count > 1 Then
                     OPIsInvalid = True
                     If _Addison.AddisonSettings.MandateSettingsRow.UseDebtorExport Then
-                        Dim foundSELVEVELDebitor As List(Of tabSELVEVELDebtorsRow) = _Session.DataSet.tabSELVEVELDebtors.Where(Function(row) row.KtoNr = AddisonOP.DebitorNo AndAlso row.SELVEVELObligoNr <> 0).ToList
+                        Dim foundSELVEVELDebitor As List(Of tabSELVEVELDebtorsRow) = _Session.DataSet.tabSELVEVELDebtors.Where(Function(row) row.KtoNr = clsUniversal.CutDebtorNo(AddisonOP.DebitorNo, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection) AndAlso row.SELVEVELObligoNr <> 0).ToList
                         If foundSELVEVELDebitor IsNot Nothing AndAlso foundSELVEVELDebitor.Count = 1 Then
                             Dim foundSELVEVELObligos2 As List(Of tabSELVEVELObligosRow) = foundSELVEVELObligos.Where(Function(row) row.SELVEVELObligoNr = foundSELVEVELDebitor(0).SELVEVELObligoNr).ToList
                             If foundSELVEVELObligos2 IsNot Nothing AndAlso foundSELVEVELObligos2.Count = 1 Then
@@ -551,15 +552,15 @@ Friend Class clsAddisonTransformer
                 End If
             End If
         End If
-        ' A debtor row carrying the OP's obligo must exist, and the first one found must already
-        ' have been exported.
+        ' A debtor row carrying the OP's obligo must exist, and the OP's own debtor row among them
+        ' must already have been exported.
         If OPIsInvalid = False AndAlso _Addison.AddisonSettings.MandateSettingsRow.UseDebtorExport Then
             Using foundDebitor As New DataView(_Session.DataSet.tabSELVEVELDebtors, "SELVEVELObligoNr=" & AddisonOP.SELVEVELObligoNr.ToString, "", DataViewRowState.CurrentRows)
                 If foundDebitor.Count = 0 Then
                     OPIsInvalid = True
                     AddisonOP.IsValid = False
                     SetInvalid(AddisonOP, -1, "Debitor mit Obligo für Obligo-Nr." & AddisonOP.SELVEVELObligoNr.ToString & " fehlt.", True)
-                ElseIf CType(foundDebitor.Item(0).Row, tabSELVEVELDebtorsRow).LastExportDate = DueToDate Then
+                ElseIf foundDebitor.Cast(Of DataRowView).Any(Function(v) CType(v.Row, tabSELVEVELDebtorsRow).KtoNr = clsUniversal.CutDebtorNo(AddisonOP.DebitorNo, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection) AndAlso CType(v.Row, tabSELVEVELDebtorsRow).LastExportDate = DueToDate) Then
                     OPIsInvalid = True
                     AddisonOP.IsValid = False
                     SetInvalid(AddisonOP, -1, "Für die Debitoren-Nr. " & AddisonOP.DebitorNo.ToString &
@@ -1239,10 +1240,10 @@ Friend Class clsAddisonTransformer
         If SyncDebtors = True Then
             For Each currentSELVEVELDebtorNo In selvevelDebtorKtoNrList
                 Try
-                    ' Indexing the empty Select result throws IndexOutOfRangeException, which is
+                    ' Indexing the empty result throws IndexOutOfRangeException, which is
                     ' read as "debtor no longer in Addison"; other exceptions propagate.
                     Dim myFoundDebitor As tabAddisonDebtorsRow =
-                        CType(_Session.DataSet.tabAddisonDebtors.Select("KtoNr=" & currentSELVEVELDebtorNo.ToString)(0), tabAddisonDebtorsRow)
+                        CType(_Session.DataSet.tabAddisonDebtors.Where(Function(row) clsUniversal.CutDebtorNo(row.KtoNr, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection) = currentSELVEVELDebtorNo).ToArray()(0), tabAddisonDebtorsRow)
                 Catch ex As Exception
                     If TypeOf ex Is IndexOutOfRangeException Then
                         foundDeletedDebtorKtoNrs.Add(currentSELVEVELDebtorNo)

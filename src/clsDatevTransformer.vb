@@ -44,7 +44,7 @@ Partial Friend Class clsDatevTransformer
                     Dim DebtorsFilteredByKtoNr() As dtsSELVEVELSession.tabSELVEVELDebtorsRow
                     ' This expects at least one SELVEVEL debtor row for the account; indexing an
                     ' empty result raises an exception.
-                    DebtorsFilteredByKtoNr = _Session.DataSet.tabSELVEVELDebtors.Select("KtoNr=" & DatevOP.DebitorNo.ToString)
+                    DebtorsFilteredByKtoNr = _Session.DataSet.tabSELVEVELDebtors.Select("KtoNr=" & clsUniversal.CutDebtorNo(DatevOP.DebitorNo, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection).ToString)
                     If DebtorsFilteredByKtoNr(0).NettoTage > 0 Then
                         If DatevOP.DocDate.AddDays(DebtorsFilteredByKtoNr(0).NettoTage) = DueToDate Then
                             DueToDate = ReferenceDate
@@ -534,12 +534,14 @@ Partial Friend Class clsDatevTransformer
                         End If
                     Next
                     If IsWrong = False Then Exit For
+                Next
+                If IsWrong Then
                     ' Wenn schon ein OP auf/nicht im Konteneinschluss gefunden wurde braucht es
                     ' das ganze Gelump nicht extra auszuwerten
                     ErrorDescription = "Konten sind nicht in der Konteneinschlussliste"
                     Me.SetInvalid(DatevOP, -1, ErrorDescription, False)
                     DatevOP.IsValid = False
-                Next
+                End If
             End If
         End If
 
@@ -672,7 +674,7 @@ Partial Friend Class clsDatevTransformer
                 End Using
 
                 If Not IsWrong Then
-                    Using view As New DataView(_Session.DataSet.tabSELVEVELDebtors, "KtoNr=" & CurrentOPRow.OPKtoNr.ToString, "", DataViewRowState.CurrentRows)
+                    Using view As New DataView(_Session.DataSet.tabSELVEVELDebtors, "KtoNr=" & clsUniversal.CutDebtorNo(CurrentOPRow.OPKtoNr, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection).ToString, "", DataViewRowState.CurrentRows)
                         If Not view Is Nothing AndAlso view.Count > 0 Then
                             Dim CurrentSELVEVELDebtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = view(0).Row
                             ' A SELVEVEL debtor counts as master data being present, so the Datev
@@ -793,13 +795,10 @@ Partial Friend Class clsDatevTransformer
                         End If
                     Next
                 End If
-                ' A row booked to the discount account ends the loop at once. Later rows are not
-                ' checked, and the currency step below is not reached for this row.
                 If IsWrong AndAlso _Datev.DatevSettings.MandateSettingsRow.ScontoAccount > 0 _
                     AndAlso CurrentOPRow.GegenKto = _Datev.DatevSettings.MandateSettingsRow.ScontoAccount Then
                     ' Skonto-Konto nur bei Kooperativ
                     IsWrong = False
-                    Exit For
                 End If
                 If Not IsWrong AndAlso WKZ = "" Then
                     ' Gegenkonto wurde gefunden, WKZ ist noch nicht gesetzt
@@ -1000,7 +999,7 @@ Partial Friend Class clsDatevTransformer
                     If _Datev.DatevSettings.MandateSettingsRow.UseDebtorExport Then
                         Dim CurrentSELVEVELDebtorsRows As List(Of dtsSELVEVELSession.tabSELVEVELDebtorsRow) = _
                            (From entry In _Session.DataSet.tabSELVEVELDebtors Where _
-                                           entry.KtoNr = DatevOP.DebitorNo _
+                                           entry.KtoNr = clsUniversal.CutDebtorNo(DatevOP.DebitorNo, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection) _
                                         AndAlso entry.SELVEVELObligoNr <> 0 _
                                                         Select entry).ToList
 
@@ -1028,14 +1027,14 @@ Partial Friend Class clsDatevTransformer
 
         ' Check: Sind für einen Obligo alle Debitoren (LastExportDate <> '')
         If Not IsWrong AndAlso _Datev.DatevSettings.MandateSettingsRow.UseDebtorExport Then
-            ' At least one SELVEVEL debtor must carry the chosen obligo. Only the first such row
-            ' is checked for LastExportDate, whichever debtor it belongs to.
+            ' At least one SELVEVEL debtor must carry the chosen obligo, and the OP's own debtor
+            ' row among them must already have been exported.
             Using view As New DataView(_Session.DataSet.tabSELVEVELDebtors, "SELVEVELObligoNr=" & DatevOP.SELVEVELObligoNr.ToString, "", DataViewRowState.CurrentRows)
                 If view.Count = 0 Then
                     IsWrong = True
                     DatevOP.IsValid = False
                     Me.SetInvalid(DatevOP, -1, "Debitor mit Obligo für Obligo-Nr." & DatevOP.SELVEVELObligoNr.ToString & " fehlt.", True)
-                ElseIf CType(view(0).Row, dtsSELVEVELSession.tabSELVEVELDebtorsRow).LastExportDate = Nothing Then
+                ElseIf view.Cast(Of DataRowView).Any(Function(v) CType(v.Row, dtsSELVEVELSession.tabSELVEVELDebtorsRow).KtoNr = clsUniversal.CutDebtorNo(DatevOP.DebitorNo, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection) AndAlso CType(v.Row, dtsSELVEVELSession.tabSELVEVELDebtorsRow).LastExportDate = Nothing) Then
                     IsWrong = True
                     DatevOP.IsValid = False
                     Me.SetInvalid(DatevOP, -1, "Für die Debitoren-Nr. " & DatevOP.DebitorNo.ToString & " (Obligo " & DatevOP.SELVEVELObligoNr.ToString & ") wurden die Stammdaten noch nicht an SELVEVEL übermittelt.", True)
@@ -1870,11 +1869,11 @@ Partial Friend Class clsDatevTransformer
             ' Aus dem Datev-Bestand werden alle Debitoren herausgefiltert, die bereits in die SELVEVEL-Debitoren-Datenbank gespiegelt wurden
             For Each CurrentKtoNrInSELVEVELDebtorsList As Integer In KtoNrsInSELVEVELDebtorsList
                 Try
-                    ' Select returns an empty array for a missing account. Indexing it throws
+                    ' The lookup gives an empty array for a missing account. Indexing it throws
                     ' IndexOutOfRangeException, which is caught to mean the account is not in
                     ' Datev.
                     Dim FoundSELVEVELDebtor As dtsSELVEVELSession.tabDatevDebtorsRow = _
-                    CType(_Session.DataSet.tabDatevDebtors.Select("KtoNr=" & CurrentKtoNrInSELVEVELDebtorsList.ToString)(0), dtsSELVEVELSession.tabDatevDebtorsRow)
+                    CType(_Session.DataSet.tabDatevDebtors.Where(Function(row) clsUniversal.CutDebtorNo(row.KtoNr, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection) = CurrentKtoNrInSELVEVELDebtorsList).ToArray()(0), dtsSELVEVELSession.tabDatevDebtorsRow)
                 Catch ex As Exception When TypeOf ex Is System.IndexOutOfRangeException
                     ' Wenn keiner gefunden wird - in die zu löschende Liste aufnehmen
                     KtoNrsToRemoveList.Add(CurrentKtoNrInSELVEVELDebtorsList)
