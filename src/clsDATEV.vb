@@ -127,9 +127,9 @@ Friend Class clsDatev
             If _DisposedValue = False Then
                 If _DatevAdditionalFieldOperators Is Nothing Then
 
-                    ' This reaches the data set through the debtors helper's parents, so
-                    ' DatevDebtors must have been read before this view is first requested.
-                    _DatevAdditionalFieldOperators = New DataView(_DatevDebtors.Parent.Parent.Parent.DataSet.tabOperatorInfos, "", "ID", DataViewRowState.CurrentRows)
+                    ' This reaches the data set through the debtors helper's parents; reading
+                    ' DatevDebtors here creates that helper if it does not exist yet.
+                    _DatevAdditionalFieldOperators = New DataView(DatevDebtors.Parent.Parent.Parent.DataSet.tabOperatorInfos, "", "ID", DataViewRowState.CurrentRows)
 
                 End If
             End If
