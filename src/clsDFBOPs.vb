@@ -487,10 +487,10 @@ Friend Class clsDFBOPs
                     ' check.
                     ObliSumString = "98" & Strings.Format(ObligoSum.SELVEVELObligoNr, "0000") & Strings.Format(Now, "ddMMyyyy") & Strings.Format(PositionsCount, "00000")
                     ObliSumString = ObliSumString & Strings.Format(ObligoSum.S_Positions, "00000")
-                    Dim Amount As Integer = Math.Abs(Convert.ToInt32(ObligoSum.S_Amount * 100))
+                    Dim Amount As Long = Math.Abs(Convert.ToInt64(ObligoSum.S_Amount * 100))
                     ObliSumString = ObliSumString & Strings.Format(Amount, "0000000000000")
                     ObliSumString = ObliSumString & Strings.Format(ObligoSum.H_Positions, "00000")
-                    Amount = Math.Abs(Convert.ToInt32(ObligoSum.H_Amount * 100))
+                    Amount = Math.Abs(Convert.ToInt64(ObligoSum.H_Amount * 100))
                     ObliSumString = ObliSumString & Strings.Format(Amount, "0000000000000")
                     ObliSumString = ObliSumString & Strings.Space(73)
                     If ObliSumString.Length <> 128 Then
@@ -736,6 +736,7 @@ Friend Class clsDFBOPs
 
         Dim SELVEVELFaxWord As Microsoft.Office.Interop.Word.Application = Nothing
         Dim SELVEVELFaxDocument As Microsoft.Office.Interop.Word.Document = Nothing
+        Dim WordStartedHere As Boolean = False
 
         With _Session.MandateSettings.MandateSettingsRow
 
@@ -751,6 +752,7 @@ Friend Class clsDFBOPs
                 If SELVEVELFaxWord Is Nothing Then
                     Try
                         SELVEVELFaxWord = CType(CreateObject("Word.Application"), Microsoft.Office.Interop.Word.Application)
+                        WordStartedHere = True
                         SELVEVELFaxWord.Visible = True
                         SELVEVELFaxWord.WindowState = Microsoft.Office.Interop.Word.WdWindowState.wdWindowStateMaximize
                         System.Threading.Thread.Sleep(2500)
@@ -787,11 +789,13 @@ Friend Class clsDFBOPs
 
                 Dim LoopCount As Integer = 0
                 Dim LoopContinue As Boolean = False
-                ' Each attempt repeats every step below, including adding the table, and waits 1.5
-                ' seconds after a failure. The sixth failed attempt rethrows.
+                ' Each attempt repeats every step below, including adding the table after removing
+                ' the one of a failed attempt, and waits 1.5 seconds after a failure. The sixth
+                ' failed attempt rethrows.
                 Do Until LoopContinue
 
                     LoopContinue = True
+                    Dim FaxTable As Microsoft.Office.Interop.Word.Table = Nothing
 
                     Try
                         SELVEVELFaxDocument.Activate()
@@ -826,7 +830,7 @@ Friend Class clsDFBOPs
                         ' shape, so changing the column count or the order of cells breaks the
                         ' navigation.
                         Dim RowCount As Integer = _Session.DataSet.tabSELVEVELObligoSums.Rows.Count * 2 + 1
-                        SELVEVELFaxDocument.Tables.Add(SELVEVELFaxWord.Selection.Range, RowCount, 5, Microsoft.Office.Interop.Word.WdDefaultTableBehavior.wdWord9TableBehavior, Microsoft.Office.Interop.Word.WdAutoFitBehavior.wdAutoFitFixed)
+                        FaxTable = SELVEVELFaxDocument.Tables.Add(SELVEVELFaxWord.Selection.Range, RowCount, 5, Microsoft.Office.Interop.Word.WdDefaultTableBehavior.wdWord9TableBehavior, Microsoft.Office.Interop.Word.WdAutoFitBehavior.wdAutoFitFixed)
 
                         SELVEVELFaxWord.Selection.TypeText("Obligo-Nr.")
                         SELVEVELFaxWord.Selection.SelectCell()
@@ -950,6 +954,12 @@ Friend Class clsDFBOPs
                         Next
 
                     Catch ex As Exception
+                        If FaxTable IsNot Nothing Then
+                            Try
+                                FaxTable.Delete()
+                            Catch
+                            End Try
+                        End If
                         My.Application.DoEvents()
                         System.Threading.Thread.Sleep(1500)
                         LoopCount = LoopCount + 1
@@ -968,9 +978,13 @@ Friend Class clsDFBOPs
 
             Catch ex As Exception
                 If SELVEVELFaxWord IsNot Nothing Then
-                    ' Quitting without saving also applies to an instance taken from an already
-                    ' running Word, and closes every document open in it.
-                    CType(SELVEVELFaxWord, Microsoft.Office.Interop.Word._Application).Quit(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                    ' A Word started here is quit without saving. In an already running Word only
+                    ' the new document is closed without saving.
+                    If WordStartedHere Then
+                        CType(SELVEVELFaxWord, Microsoft.Office.Interop.Word._Application).Quit(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                    ElseIf SELVEVELFaxDocument IsNot Nothing Then
+                        CType(SELVEVELFaxDocument, Microsoft.Office.Interop.Word._Document).Close(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                    End If
                 End If
                 Throw ex
             End Try

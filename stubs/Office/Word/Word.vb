@@ -21,7 +21,12 @@ Namespace Microsoft.Office.Interop.Word
         Function Add(Optional Template As Object = Nothing, Optional NewTemplate As Object = Nothing, Optional DocumentType As Object = Nothing, Optional Visible As Object = Nothing) As Document
     End Interface
 
+    Public Interface _Document
+        Sub Close(Optional SaveChanges As Object = Nothing, Optional OriginalFormat As Object = Nothing, Optional RouteDocument As Object = Nothing)
+    End Interface
+
     Public Interface Document
+        Inherits _Document
         ReadOnly Property Bookmarks As Bookmarks
         ReadOnly Property Tables As Tables
         Sub Activate()
@@ -39,7 +44,11 @@ Namespace Microsoft.Office.Interop.Word
     End Interface
 
     Public Interface Tables
-        Function Add(Range As Range, NumRows As Integer, NumColumns As Integer, Optional DefaultTableBehavior As Object = Nothing, Optional AutoFitBehavior As Object = Nothing) As Object
+        Function Add(Range As Range, NumRows As Integer, NumColumns As Integer, Optional DefaultTableBehavior As Object = Nothing, Optional AutoFitBehavior As Object = Nothing) As Table
+    End Interface
+
+    Public Interface Table
+        Sub Delete()
     End Interface
 
     Public Interface Range

@@ -55,6 +55,11 @@ Namespace Microsoft.Office.Interop.Word
             _ActiveDocument = Doc
         End Sub
 
+        Friend Sub Close(Doc As DocumentClass)
+            _Documents.Remove(Doc)
+            If _ActiveDocument Is Doc Then _ActiveDocument = Nothing
+        End Sub
+
         Public Function CentimetersToPoints(Centimeters As Single) As Single Implements _Application.CentimetersToPoints
             Return CSng(Centimeters * 72 / 2.54)
         End Function
@@ -125,6 +130,13 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         ''' <summary>
+        ''' Closes the document; a file already saved stays.
+        ''' </summary>
+        Public Sub Close(Optional SaveChanges As Object = Nothing, Optional OriginalFormat As Object = Nothing, Optional RouteDocument As Object = Nothing) Implements _Document.Close
+            _Application.Close(Me)
+        End Sub
+
+        ''' <summary>
         ''' The bookmarks marked in the text, in text order.
         ''' </summary>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
@@ -147,14 +159,27 @@ Namespace Microsoft.Office.Interop.Word
         ''' <summary>
         ''' Inserts a table at the range's position; the selection moves into its first cell.
         ''' </summary>
-        Public Function Add(Range As Range, NumRows As Integer, NumColumns As Integer, Optional DefaultTableBehavior As Object = Nothing, Optional AutoFitBehavior As Object = Nothing) As Object Implements Tables.Add
-            Dim Table As New TableClass(NumRows, NumColumns)
+        Public Function Add(Range As Range, NumRows As Integer, NumColumns As Integer, Optional DefaultTableBehavior As Object = Nothing, Optional AutoFitBehavior As Object = Nothing) As Table Implements Tables.Add
+            Dim Table As New TableClass(Me, NumRows, NumColumns)
             Text.Insert(DirectCast(Range, RangeClass).Position, ChrW(TableMark + _Tables.Count))
             _Tables.Add(Table)
             Selection.EnterTable(Table)
             Changed()
             Return Table
         End Function
+
+        ''' <summary>
+        ''' Removes the table and its placeholder character; the tables after it move up.
+        ''' </summary>
+        Friend Sub Delete(Table As TableClass)
+            Dim Index As Integer = _Tables.IndexOf(Table)
+            Text.Remove(Text.ToString().IndexOf(ChrW(TableMark + Index)), 1)
+            For Later As Integer = Index + 1 To _Tables.Count - 1
+                Text.Replace(ChrW(TableMark + Later), ChrW(TableMark + Later - 1))
+            Next
+            _Tables.RemoveAt(Index)
+            Changed()
+        End Sub
 
         ''' <summary>
         ''' Saves the document while it and the program are visible; the first save writes the
@@ -241,11 +266,14 @@ Namespace Microsoft.Office.Interop.Word
     ''' cell hold the same cell.
     ''' </summary>
     Friend Class TableClass
+        Implements Table
 
         Friend ReadOnly Rows, Cols As Integer
         Friend ReadOnly Grid(,) As CellClass
+        Private ReadOnly _Document As DocumentClass
 
-        Friend Sub New(Rows As Integer, Cols As Integer)
+        Friend Sub New(Document As DocumentClass, Rows As Integer, Cols As Integer)
+            _Document = Document
             Me.Rows = Rows
             Me.Cols = Cols
             ReDim Grid(Rows, Cols)
@@ -254,6 +282,10 @@ Namespace Microsoft.Office.Interop.Word
                     Grid(Row, Col) = New CellClass With {.Row = Row, .Col = Col, .LastRow = Row, .LastCol = Col}
                 Next
             Next
+        End Sub
+
+        Public Sub Delete() Implements Table.Delete
+            _Document.Delete(Me)
         End Sub
 
         ''' <summary>
