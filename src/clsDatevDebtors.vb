@@ -133,7 +133,7 @@ Friend Class clsDatevDebtors
         If Me._Datev.Parent.DataSet.tabDatevDebtors IsNot Nothing AndAlso Me._Datev.Parent.DataSet.tabDatevDebtors.Count > 0 Then
             Try
                 ' The filter takes an Integer, so the account number needs no quoting.
-                If CInt(Me._Datev.Parent.DataSet.tabDatevDebtors.Compute("Count", "KtoNr=" & DebtorNo.ToString)) > 0 Then
+                If CInt(Me._Datev.Parent.DataSet.tabDatevDebtors.Compute("Count(KtoNr)", "KtoNr=" & DebtorNo.ToString)) > 0 Then
                     functionReturnValue = True
                 End If
 
