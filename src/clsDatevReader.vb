@@ -583,7 +583,7 @@ Friend Class clsDatevReader
             ' The dots are removed before the value is converted, because the target field takes
             ' no decimal points. "0" keeps the preset 0.
             ss = pColumns(107).Trim
-            If ss <> "0" Then
+            If ss <> "0" AndAlso ss.Length > 0 Then
                 ss = ss.Replace(".", "")
                 .Kreditlimit = ss
             End If
