@@ -178,11 +178,11 @@ Friend Class clsIncludedAccounts
 
                         AccountCount += 1
                     End While
-
-                    r.Close()
-                    r.Dispose()
-                    r = Nothing
                 End If
+
+                r.Close()
+                r.Dispose()
+                r = Nothing
 
                 LineCount = 0 'Ende erfolgreich!!!
 
