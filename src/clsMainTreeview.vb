@@ -177,23 +177,6 @@ Friend Class clsMainTreeview
             ' zunächst den Treeview als valides Objekt
             ' komplett komplett zurücksetzen 
 
-            RemoveForms(Nothing)
-
-            If _Session Is Nothing Then
-
-                booOk = False
-
-                _TreeIsBuilding = False
-
-            End If
-
-        End If
-
-        ' The selection is remembered only by form name and control name, because every form is
-        ' replaced below. A node is restored only if its new form has the same Name as the old
-        ' one.
-        If booOk Then
-
             '################################################################
             ' selektierte Node mit Formularnahmen ermitteln
 
@@ -214,6 +197,23 @@ Friend Class clsMainTreeview
                 End If
 
             End If
+
+            RemoveForms(Nothing)
+
+            If _Session Is Nothing Then
+
+                booOk = False
+
+                _TreeIsBuilding = False
+
+            End If
+
+        End If
+
+        ' The selection is remembered only by form name and control name, because every form is
+        ' replaced below. A node is restored only if its new form has the same Name as the old
+        ' one.
+        If booOk Then
 
             ' This one flag controls the debtor nodes in both the import section and the export
             ' section.
