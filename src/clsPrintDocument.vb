@@ -73,8 +73,10 @@ Friend Class clsPrintDocument
     Friend Sub Dispose()
         PageSetUpDialog1.Dispose()
         PrintDialog1.Dispose()
+        PrintPreviewDialog1.Dispose()
         PrintDocument1.Dispose()
         Textbox1.Dispose()
+        fntText.Dispose()
     End Sub
 #End Region
 
