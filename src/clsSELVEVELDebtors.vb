@@ -536,6 +536,8 @@ Friend Class clsSELVEVELDebtors
 
     Next
 
+    DebtorsToReWorkView.Dispose()
+
     Return ReworkedCount
 
   End Function
@@ -1600,13 +1602,15 @@ Friend Class clsSELVEVELDebtors
     retValue.InvalidFieldName = ""
     retValue.LogicObject = Me
 
-    For Each drowv As DataRowView In Me.SELVEVELDebtorsView
-      Dim drSELVEVELDebtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = drowv.Row
-      Dim vResult As clsSELVEVELBase.ValidateResult = Validate(drSELVEVELDebtor)
-      If vResult.MessageID <> -1 Then
-        retValue.MessageID = 762
-      End If
-    Next
+    Using dvDebtors As DataView = Me.SELVEVELDebtorsView
+      For Each drowv As DataRowView In dvDebtors
+        Dim drSELVEVELDebtor As dtsSELVEVELSession.tabSELVEVELDebtorsRow = drowv.Row
+        Dim vResult As clsSELVEVELBase.ValidateResult = Validate(drSELVEVELDebtor)
+        If vResult.MessageID <> -1 Then
+          retValue.MessageID = 762
+        End If
+      Next
+    End Using
 
     Return retValue
 
@@ -1805,8 +1809,11 @@ Friend Class clsSELVEVELDebtors
         '############################################## a change will be presanto directly after basic validations
         '############################################## on the selvevel
         SurveillanceColumnChanges = False
-        SetCurrentDebtorState(e.Row)
-        SurveillanceColumnChanges = True
+        Try
+          SetCurrentDebtorState(e.Row)
+        Finally
+          SurveillanceColumnChanges = True
+        End Try
       End If
 
     End If
