@@ -812,7 +812,7 @@ Friend Class clsSELVEVELDebtors
 
     '############################################### Check the SELVEVELFormat
 
-    Dim F115Format As Date = CDate("30.11.2013")
+    Dim F115Format As Date = New Date(2013, 11, 30)
     ' Up to and including the cutover date, the F115 layout is written for every system. After it,
     ' DATEV gets F415 and ADDISON F425, and other systems write nothing and return 0.
     If Now <= F115Format Then

@@ -26,8 +26,8 @@ Friend Class clsSELVEVELObligos
         t.CurrencyCodeColumn.DefaultValue = ""
         t.SELVEVELCompanyNameColumn.DefaultValue = ""
         t.OpExportBalancesTransitAccountColumn.DefaultValue = 0
-        t.OPFromColumn.DefaultValue = Convert.ToDateTime("01.01.2000")
-        t.OPToColumn.DefaultValue = Convert.ToDateTime("31.12.2050")
+        t.OPFromColumn.DefaultValue = New Date(2000, 1, 1)
+        t.OPToColumn.DefaultValue = New Date(2050, 12, 31)
 
         'Validatoren initiieren.
         SetValidators()
@@ -401,7 +401,7 @@ Friend Class clsSELVEVELObligos
                 RetValid = 786
                 Dim d1 As Date
                 If Date.TryParse(Value, d1) Then
-                    If d1 >= Convert.ToDateTime("01.01.2000") And d1 <= Convert.ToDateTime("31.12.2050") Then
+                    If d1 >= New Date(2000, 1, 1) And d1 <= New Date(2050, 12, 31) Then
                         RetValid = -1
                     End If
                 End If
@@ -410,7 +410,7 @@ Friend Class clsSELVEVELObligos
                 RetValid = 787
                 Dim d1 As Date
                 If Date.TryParse(Value, d1) Then
-                    If d1 >= Convert.ToDateTime("01.01.2000") And d1 <= Convert.ToDateTime("31.12.2050") Then
+                    If d1 >= New Date(2000, 1, 1) And d1 <= New Date(2050, 12, 31) Then
                         RetValid = -1
                     End If
                 End If

@@ -423,8 +423,8 @@ Friend Class clsSELVEVELUpdater
             ' Every existing row gets the range 01.01.2000 to 31.12.2050, overwriting any values
             ' already present.
             For Each Row As DataRow In Table.Rows
-                Row("OpFrom") = Convert.ToDateTime("01.01.2000")
-                Row("OpTo") = Convert.ToDateTime("31.12.2050")
+                Row("OpFrom") = New Date(2000, 1, 1)
+                Row("OpTo") = New Date(2050, 12, 31)
                 Row.AcceptChanges()
             Next
         End If
