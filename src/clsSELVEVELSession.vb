@@ -188,6 +188,10 @@ Friend Class clsSELVEVELSession
         Catch ex As Exception
             ' Raised before the exception is translated and thrown.
             RaiseEvent InitializingFailed()
+            If _XMLDBManager IsNot Nothing Then
+                _XMLDBManager.Dispose()
+                _XMLDBManager = Nothing
+            End If
 
             ' Lock, lock-release and create failures become MandateLockedException or
             ' SessionInitFailedException with messenger texts. A user abort passes through
@@ -592,7 +596,6 @@ Friend Class clsSELVEVELSession
     ''' Löscht den Bestand von Daten je nach Ebene
     ''' </summary>
     Friend Sub Clear(Level As clsSELVEVELBase.ClearLevels)
-        Dim dtsActDate As DateTime
         Select Case Level
             ' Clears the raw imports of both bookkeeping systems and everything derived from
             ' them, and resets every import and export status.
@@ -608,7 +611,7 @@ Friend Class clsSELVEVELSession
                 _DataSet.tabDFBOPs.Clear()
                 _DataSet.tabSELVEVELObligoSums.Clear()
                 With MandateSettings.MandateSettingsRow
-                    .LastImportDate = dtsActDate
+                    .LastImportDate = Convert.ToDateTime("01.01.1900")
                     .LastImportStatus = "Import noch nicht erfolgt."
                     .LastExportOPDate = Convert.ToDateTime("01.01.1900")
                     .LastExportOPFileName = ""
