@@ -50,7 +50,7 @@ Friend Class clsUniversal
                         Case "Boolean"
                             rng.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
                         Case "Double", "Decimal"
-                            rng.NumberFormat = "###.###.##0,00"
+                            rng.NumberFormat = "###,###,##0.00"
                     End Select
 
                     oCol += 1
@@ -120,7 +120,7 @@ Friend Class clsUniversal
                                     oData(oRow, oCol) = ""
                                     ' A true value becomes "x" and false stays an empty string,
                                     ' which matches the centred alignment set for Boolean columns.
-                                    If Convert.ToBoolean(datagridrow.Cells(dgCol.Index).EditedFormattedValue) Then
+                                    If Convert.ToString(datagridrow.Cells(dgCol.Index).EditedFormattedValue) <> "" AndAlso Convert.ToBoolean(datagridrow.Cells(dgCol.Index).EditedFormattedValue) Then
                                         oData(oRow, oCol) = "x"
                                     End If
                                 Case Else
@@ -159,6 +159,7 @@ Friend Class clsUniversal
                     ' leaves the last visible column for the border range.
                     oCol -= 1
                 Catch ex As Exception
+                    oCol = Grid.Columns.GetColumnCount(System.Windows.Forms.DataGridViewElementStates.Visible)
                 End Try
 
 
