@@ -41,9 +41,12 @@ Friend Class dlgDataStatus
         Select Case Result.Status
             Case clsSELVEVELSession.DataStatus.OK
                 Me.PictureBoxOK.Visible = True
-            ' Both statuses show the warning icon. Any other status leaves all three icons hidden.
-            Case clsSELVEVELSession.DataStatus.Warning, clsSELVEVELSession.DataStatus.ErrorsNotTransferable
+            ' Warning shows the warning icon, ErrorsNotTransferable the error icon. Any other
+            ' status leaves all three icons hidden.
+            Case clsSELVEVELSession.DataStatus.Warning
                 Me.PictureBoxWarning.Visible = True
+            Case clsSELVEVELSession.DataStatus.ErrorsNotTransferable
+                Me.PictureBoxError.Visible = True
             Case Else
                 ' Tu nichts
         End Select
