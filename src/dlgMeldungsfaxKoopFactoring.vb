@@ -27,13 +27,13 @@ Friend Class dlgMeldungsfaxKoopFactoring
         If Now.DayOfWeek = DayOfWeek.Sunday Then
             WorkDate = WorkDate.AddDays(-1)
         End If
+        ' On a Monday it goes back two more days, so Monday gives Friday too.
+        If Now.DayOfWeek = DayOfWeek.Monday Then
+            WorkDate = WorkDate.AddDays(-2)
+        End If
         ' The text is parsed back with Date.TryParse in OK_Button_Click, so the format must suit
         ' the current culture.
         Me.TextBoxKontoauszugDatum.Text = Format(WorkDate, "dd.MM.yyyy")
-
-        If Now.DayOfWeek = DayOfWeek.Monday Then
-            WorkDate = WorkDate.AddDays(-1)
-        End If
 
     End Sub
 
