@@ -135,7 +135,7 @@ Friend Class frmAddisonDebtors
                 .AutoResizeColumns()
             End With
 
-            _GridInitialized = False
+            _GridInitialized = True
         End If
     End Sub
 
