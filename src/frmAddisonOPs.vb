@@ -76,10 +76,10 @@ Friend Class frmAddisonOPs
     End Sub
 
     Private Sub SetDataBindings()
-        ' The view is rebuilt when there is none, when it is empty, or when a debtor filter is
-        ' still pending. Because _Debtor is reset at the end, a later show keeps a non-empty view.
-        ' An empty debtor view is replaced by the unfiltered view on the next show.
-        If _CurrentDataView Is Nothing OrElse _CurrentDataView.Count <= 0 Or _Debtor <> 0 Then
+        ' The view is rebuilt when there is none, or when a debtor filter is
+        ' still pending. Because _Debtor is reset at the end, a later show keeps the current view.
+        ' An empty debtor view stays in place on the next show.
+        If _CurrentDataView Is Nothing OrElse _Debtor <> 0 Then
             'A new dataview is required to be destructed if Debtor changes
             If _Debtor = 0 Then
                 _CurrentDataView = Me._AddisonOps.AddisonOPsView("", "")
