@@ -221,6 +221,8 @@ Friend Class frmDatevDebtorsNotSellable
             _HideToggle = 1
             HideColumns()
 
+            _HasShown = True
+
         End If
 
     End Sub
