@@ -45,9 +45,9 @@ Friend Class frmDatevOPs
 
     Private Sub SetDatabindings()
 
-        ' The view is rebuilt when there is none, when it is empty, or when a debtor filter is
-        ' still pending from the constructor.
-        If _CurrentDataView Is Nothing OrElse _CurrentDataView.Count <= 0 Or _Debtor <> 0 Then
+        ' The view is rebuilt when there is none, or when a debtor filter is still pending from
+        ' the constructor. An empty debtor view stays in place on the next show.
+        If _CurrentDataView Is Nothing OrElse _Debtor <> 0 Then
             If _Debtor = 0 Then
                 _CurrentDataView = _DatevOps.DatevOpsView("", "")
             End If
