@@ -221,10 +221,15 @@ Friend Class frmAddisonSettings
         If Me.chkUseDebtorsExport.Checked = False Then
             ' Set Dependent Flags to fals
             Me.chkSetDeleteFlagIfDebtorDoesNotExist.Checked = False
+            Me.chkSetDeleteFlagIfDebtorDoesNotExist.DataBindings("Checked").WriteValue()
             Me.chkUseBookkeepingSystemLimit.Checked = False
+            Me.chkUseBookkeepingSystemLimit.DataBindings("Checked").WriteValue()
             Me.chkExportOnlyDebtorsWithOP.Checked = False
+            Me.chkExportOnlyDebtorsWithOP.DataBindings("Checked").WriteValue()
             Me.chkAutoAcceptDebtorChanges.Checked = False
+            Me.chkAutoAcceptDebtorChanges.DataBindings("Checked").WriteValue()
             Me.txtExcludeAccountSortierschluessel.Text = "0"
+            Me.txtExcludeAccountSortierschluessel.DataBindings("Text").WriteValue()
         End If
         Me.EnableDebtorControls()
 

@@ -240,10 +240,15 @@ Friend Class frmDatevSettings
     Private Sub chkUseDebtorsExport_Click(sender As Object, e As EventArgs) Handles chkUseDebtorsExport.Click
         If chkUseDebtorsExport.Checked = False Then
             chkUseBookkeepingSystemLimit.Checked = False
+            chkUseBookkeepingSystemLimit.DataBindings("Checked").WriteValue()
             chkSetDeleteFlagIfDebtorDoesNotExist.Checked = False
+            chkSetDeleteFlagIfDebtorDoesNotExist.DataBindings("Checked").WriteValue()
             chkExportOnlyDebtorsWithOP.Checked = False
+            chkExportOnlyDebtorsWithOP.DataBindings("Checked").WriteValue()
             chkAutoAcceptDebtorChanges.Checked = False
+            chkAutoAcceptDebtorChanges.DataBindings("Checked").WriteValue()
             chkUseDatevFields.Checked = False
+            chkUseDatevFields.DataBindings("Checked").WriteValue()
         End If
 
         EnableDebtorControls()
