@@ -138,6 +138,11 @@ Friend Class frmInternalFunctions
     ''' </summary>
     Private Sub ButtonDeleteWithoutSettings_Click(sender As Object, e As EventArgs) Handles ButtonDeleteWithoutSettings.Click
 
+        If _Session Is Nothing Then
+            _Converter.Messenger.Message(765).Show()
+            Exit Sub
+        End If
+
         ' get verification
         If _Converter.Messenger.Message(26).Show() = MsgBoxResult.Yes Then
 
@@ -334,7 +339,7 @@ Friend Class frmInternalFunctions
         Handles CheckBoxDebugDatevCalls.CheckedChanged
 
         ' This box has no _DoEvents guard, so the value is also written when Shown sets it.
-        _Session.Datev.DatevReader.DatevCallsToClipboard = CheckBoxDebugDatevCalls.Checked
+        If _Session IsNot Nothing Then _Session.Datev.DatevReader.DatevCallsToClipboard = CheckBoxDebugDatevCalls.Checked
 
     End Sub
 
@@ -355,6 +360,7 @@ Friend Class frmInternalFunctions
             ' The file is read as Windows-1252.
             Dim _encoding As Encoding = System.Text.Encoding.GetEncoding(1252)
             Dim _debtorsRow As dtsSELVEVELSession.tabSELVEVELDebtorsRow
+            Dim _previousDebtors As DataTable = Nothing
             Dim _valueBirthDate As Date
 
             Try
@@ -366,6 +372,7 @@ Friend Class frmInternalFunctions
                 Dim _KtoNr As Integer
 
                 ' delete all debtors
+                _previousDebtors = _Session.DataSet.tabSELVEVELDebtors.Copy()
                 _Session.DataSet.tabSELVEVELDebtors.Clear()
                 _Session.DataSet.tabSELVEVELDebtors.AcceptChanges()
 
@@ -558,6 +565,12 @@ Friend Class frmInternalFunctions
                     _SELVEVELDebtorsTextfile.Close()
                     _SELVEVELDebtorsTextfile.Dispose()
 
+                End If
+
+                ' The debtors as they were before the import are put back.
+                If _previousDebtors IsNot Nothing Then
+                    _Session.DataSet.tabSELVEVELDebtors.Clear()
+                    _Session.DataSet.tabSELVEVELDebtors.Merge(_previousDebtors)
                 End If
 
                 Throw ex
