@@ -187,6 +187,8 @@ Friend Class frmMandateSettings
             txtSELVEVELFaxWordTemplateFileName.Focus()
             Me.ValidateForm(Nothing)
         End If
+
+        OpenFileDialog.Dispose()
     End Sub
 
     Private Sub ComboBoxBookkeepingSystem_SelectionChangeCommitted(sender As Object, e As EventArgs) Handles ComboBoxBookkeepingSystem.SelectionChangeCommitted
