@@ -223,6 +223,8 @@ Friend Class frmSELVEVELDebtors
                 .AutoResizeColumns()
                 .AutoResizeRows()
 
+                HideColumns()
+
                 _GridInitialized = True
             End With
         End If
