@@ -150,4 +150,20 @@ Public Class BaseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MandateOfAnotherVersionIsRefusedAndLeftUnlocked()
+        Using env As New TestEnvironment()
+            Using First As clsSELVEVELBase = env.NewConverter()
+                First.CreateMandate(100, "Erster")
+            End Using
+            Dim MandateFile As String = Path.Combine(env.DataPath, "1.XML")
+            File.WriteAllText(MandateFile, Text.RegularExpressions.Regex.Replace(File.ReadAllText(MandateFile), "<Version>[^<]*</Version>", "<Version>1.0</Version>"))
+
+            Using Second As clsSELVEVELBase = env.NewConverter()
+                Assert.Throws(Of clsSELVEVELSession.SessionInitFailedException)(Sub() Second.OpenMandate(1))
+                Assert.False(File.Exists(Path.Combine(env.DataPath, "1_" & Second.LockFileName)))
+            End Using
+        End Using
+    End Sub
+
 End Class

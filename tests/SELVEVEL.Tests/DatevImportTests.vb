@@ -99,16 +99,18 @@ Public Class DatevImportTests
     <Fact>
     Public Sub ImportTakesADebtorWithEmptyTextFields()
         Using env As New TestEnvironment()
-            ' No EU VAT id and no contact: DATEV writes these fields empty, without quotes.
+            ' No EU VAT id, no contact and no credit limit: DATEV writes these fields empty, without quotes.
             Dim Fields As String() = DebtorInRange.Split(";"c)
             Fields(9) = ""
             Fields(101) = ""
+            Fields(107) = ""
             Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env, {OPInRange}, {String.Join(";", Fields)})
 
             Session.Datev.DatevReader.Read()
             Session.Datev.DatevTransformer.TransformDebtors()
 
             Assert.Equal("", Session.DataSet.tabDatevDebtors.Single().EGUStID)
+            Assert.Equal(0, Session.DataSet.tabDatevDebtors.Single().Kreditlimit)
             Assert.Equal("", Session.DataSet.tabSELVEVELDebtors.Single().UStIdentNo)
             Assert.Equal(1, Session.DataSet.tabSELVEVELDebtors.Single().SELVEVELObligoNr)
         End Using
@@ -132,6 +134,23 @@ Public Class DatevImportTests
             Session.Datev.DatevTransformer.TransformDebtors()
 
             Assert.Equal("Muster GmbH", Session.DataSet.tabSELVEVELDebtors.Single().Name)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IncludedContraAccountOfALaterRowIncludesTheOP()
+        Using env As New TestEnvironment()
+            ' R1's payment is booked against the bank account 1200, the only included account.
+            Dim Session As SELVEVEL.clsSELVEVELSession = NewDatevSession(env,
+                {OPInRange, "10001;;R1;15012026;14022026;;19,00;;;;;;1200;;;;;;Zahlung R1;;01-2026-1;2"}, {DebtorInRange})
+            Session.DataSet.tabIncludedAccounts.AddtabIncludedAccountsRow(1200, 1, "Bank")
+
+            Session.Datev.DatevReader.Read()
+            Session.Datev.DatevTransformer.TransformDebtors()
+            Session.Datev.DatevTransformer.TransformOPs()
+
+            Assert.Equal(2, Session.DataSet.tabDatevOP.Count)
+            Assert.DoesNotContain(Session.DataSet.tabNotSellableDatevOPs, Function(OP) "Konten sind nicht in der Konteneinschlussliste".Equals(OP("Description")))
         End Using
     End Sub
 

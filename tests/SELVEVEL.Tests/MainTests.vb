@@ -219,6 +219,16 @@ Public Class MainTests
         Return Main
     End Function
 
+    ''' <summary>
+    ''' Turns the Addison mandate's debtor export on and writes its debtor file: the header and the given lines.
+    ''' </summary>
+    Private Shared Sub WriteAddisonDebtors(Session As clsSELVEVELSession, ParamArray Lines As String())
+        Session.MandateSettings.MandateSettingsRow.UseDebtorExport = True
+        File.WriteAllLines(Path.Combine(Session.MandateSettings.MandateSettingsRow.AddisonImportFolder, "DebExport.csv"),
+            {"Kontonummer;Kurzbezeichnung;Langbezeichnung;Name1;Name2;Strasse;Land;PLZ;Ort;UST-IDNummer;Sortierschlüssel1;Kreditlimit"}.Concat(Lines),
+            System.Text.Encoding.GetEncoding(1252))
+    End Sub
+
     <Fact>
     Public Sub AddisonImportReadsTransformsShowsStatusAndSaves()
         Using env As New TestEnvironment()
@@ -244,6 +254,41 @@ Public Class MainTests
             Using Converter As clsSELVEVELBase = env.NewConverter()
                 Converter.OpenMandate(MandateID)
                 Assert.Equal(2, Converter.Session.DataSet.tabAddisonOP.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddisonDebtorWithErrorsGoesToTheKnockListWithItsOPs()
+        Using env As New TestEnvironment()
+            Using Main As TestMain = NewAddisonMain(env)
+                Dim Session As clsSELVEVELSession = Main.Converter.Session
+                ' Debtor 10002 has no place.
+                WriteAddisonDebtors(Session, "10001;Muster;Muster GmbH;Muster GmbH;;Hauptstr. 1;D;10115;Berlin;;0;0",
+                                    "10002;Beispiel;Beispiel AG;Beispiel AG;;Hauptstr. 2;D;10115;;;0;0")
+                Assert.True(Main.Import())
+                Assert.Equal(10002, Session.DataSet.tabNotSellableAddisonDebtors.Single().KtoNr)
+                Assert.Contains(Session.DataSet.tabNotSellableAddisonOps, Function(OP) OP.OPKtoNr = 10002)
+
+                Assert.Equal(1, Session.Addison.AddisonDebtorsNotSellable.MoveNotSellAbleAddisonDebtorsToKnockOutList())
+                Session.Addison.AddisonOPsNotSellable.Validate()
+                Assert.DoesNotContain(Session.DataSet.tabNotSellableAddisonOps, Function(OP) OP.OPKtoNr = 10002)
+                Assert.Equal(10002, Session.DataSet.tabKnockAccounts.Single().KnockAccountNo)
+                Main.CloseProgram()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddisonImportStopsAtADebtorLineWithTooManyFields()
+        Using env As New TestEnvironment()
+            Using Main As TestMain = NewAddisonMain(env)
+                ' A semicolon in the first debtor's name.
+                WriteAddisonDebtors(Main.Converter.Session, "10001;Muster;Muster GmbH;Muster; GmbH;;Hauptstr. 1;D;10115;Berlin;;0;0",
+                                    "10002;Beispiel;Beispiel AG;Beispiel AG;;Hauptstr. 2;D;10115;Berlin;;0;0")
+                Assert.False(Main.Import())
+                Assert.Equal(916, dekodiUniversal.Messenger.LastMessageID)
+                Main.CloseProgram()
             End Using
         End Using
     End Sub
