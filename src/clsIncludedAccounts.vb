@@ -54,7 +54,6 @@ Friend Class clsIncludedAccounts
         Dim LineCount As Integer = 0
         Dim fContinue As Boolean = True
 
-        '==> 8.2.4√
         Dim lstObligos As List(Of Integer) = Nothing
 
         'Use ZKA Charset
@@ -77,8 +76,7 @@ Friend Class clsIncludedAccounts
                 Case Is > 1
                     AllowSELVEVELObligos = True
 
-                    '8.2.4 Requisite Obligos
-                    '==> 8.2.4√
+                    'Requisite Obligos
                     lstObligos = (From e In _Session.DataSet.tabSELVEVELObligos
                                   Select e.SELVEVELObligoNr).ToList
             End Select
@@ -153,7 +151,6 @@ Friend Class clsIncludedAccounts
                                 Exit While
                             End If
 
-                            '==> 8.2.4√
                             If (From e In lstObligos Where e = CurrentObligo).Count = 0 Then
                                 fContinue = False
                                 AccountCount = -1

@@ -214,7 +214,7 @@ Friend Class frmKnockAccounts
         Try
             ' The row may already be gone, for example after a delete, and a failed lookup leaves
             ' curCell Nothing so validation is skipped.
-            curCell = DataGridview1.Rows(e.RowIndex).Cells(e.ColumnIndex) 'Issue #203, antipattern#7
+            curCell = DataGridview1.Rows(e.RowIndex).Cells(e.ColumnIndex)
         Catch ex As Exception
             'Do nothing by system design.
         End Try
