@@ -188,6 +188,8 @@ Friend Class clsAddisonTransformer
     Private Sub SetAddisonOpSellableStatus(ByVal AddisonOP As clsAddisonOP)
         Dim MyTargetCurrency As String = ""
         Dim DueToDate As Date
+        ' The OP's debtor number as the SELVEVEL debtors store it.
+        Dim SELVEVELDebtorNo As Integer = clsUniversal.CutDebtorNo(AddisonOP.DebitorNo, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection)
 
         AddisonOP.IsValid = True
         Dim OPIsInvalid As Boolean = False
@@ -536,7 +538,7 @@ Friend Class clsAddisonTransformer
                 If foundSELVEVELObligos IsNot Nothing AndAlso foundSELVEVELObligos.Count > 1 Then
                     OPIsInvalid = True
                     If _Addison.AddisonSettings.MandateSettingsRow.UseDebtorExport Then
-                        Dim foundSELVEVELDebitor As List(Of tabSELVEVELDebtorsRow) = _Session.DataSet.tabSELVEVELDebtors.Where(Function(row) row.KtoNr = clsUniversal.CutDebtorNo(AddisonOP.DebitorNo, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection) AndAlso row.SELVEVELObligoNr <> 0).ToList
+                        Dim foundSELVEVELDebitor As List(Of tabSELVEVELDebtorsRow) = _Session.DataSet.tabSELVEVELDebtors.Where(Function(row) row.KtoNr = SELVEVELDebtorNo AndAlso row.SELVEVELObligoNr <> 0).ToList
                         If foundSELVEVELDebitor IsNot Nothing AndAlso foundSELVEVELDebitor.Count = 1 Then
                             Dim foundSELVEVELObligos2 As List(Of tabSELVEVELObligosRow) = foundSELVEVELObligos.Where(Function(row) row.SELVEVELObligoNr = foundSELVEVELDebitor(0).SELVEVELObligoNr).ToList
                             If foundSELVEVELObligos2 IsNot Nothing AndAlso foundSELVEVELObligos2.Count = 1 Then
@@ -560,7 +562,7 @@ Friend Class clsAddisonTransformer
                     OPIsInvalid = True
                     AddisonOP.IsValid = False
                     SetInvalid(AddisonOP, -1, "Debitor mit Obligo für Obligo-Nr." & AddisonOP.SELVEVELObligoNr.ToString & " fehlt.", True)
-                ElseIf foundDebitor.Cast(Of DataRowView).Any(Function(v) CType(v.Row, tabSELVEVELDebtorsRow).KtoNr = clsUniversal.CutDebtorNo(AddisonOP.DebitorNo, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection) AndAlso CType(v.Row, tabSELVEVELDebtorsRow).LastExportDate = DueToDate) Then
+                ElseIf foundDebitor.Cast(Of DataRowView).Select(Function(v) CType(v.Row, tabSELVEVELDebtorsRow)).Any(Function(row) row.KtoNr = SELVEVELDebtorNo AndAlso row.LastExportDate = DueToDate) Then
                     OPIsInvalid = True
                     AddisonOP.IsValid = False
                     SetInvalid(AddisonOP, -1, "Für die Debitoren-Nr. " & AddisonOP.DebitorNo.ToString &
@@ -1238,12 +1240,12 @@ Friend Class clsAddisonTransformer
             End If
         End If
         If SyncDebtors = True Then
+            Dim AddisonDebtorsByCutKtoNr As ILookup(Of Integer, tabAddisonDebtorsRow) = _Session.DataSet.tabAddisonDebtors.ToLookup(Function(row) clsUniversal.CutDebtorNo(row.KtoNr, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection))
             For Each currentSELVEVELDebtorNo In selvevelDebtorKtoNrList
                 Try
                     ' Indexing the empty result throws IndexOutOfRangeException, which is
                     ' read as "debtor no longer in Addison"; other exceptions propagate.
-                    Dim myFoundDebitor As tabAddisonDebtorsRow =
-                        CType(_Session.DataSet.tabAddisonDebtors.Where(Function(row) clsUniversal.CutDebtorNo(row.KtoNr, _Addison.AddisonSettings.MandateSettingsRow.DebtorNoCutDirection) = currentSELVEVELDebtorNo).ToArray()(0), tabAddisonDebtorsRow)
+                    Dim myFoundDebitor As tabAddisonDebtorsRow = AddisonDebtorsByCutKtoNr(currentSELVEVELDebtorNo).ToArray()(0)
                 Catch ex As Exception
                     If TypeOf ex Is IndexOutOfRangeException Then
                         foundDeletedDebtorKtoNrs.Add(currentSELVEVELDebtorNo)

@@ -446,6 +446,8 @@ Partial Friend Class clsDatevTransformer
     Private Sub SetDatevOpSellableStatus(ByVal DatevOP As clsDatevOP)
         Dim OPSum As Decimal 'Wird übverflüssig und wird ins übergeordnete erhoben
         Dim DueToDate As Date
+        ' The item's debtor number as the SELVEVEL debtors store it.
+        Dim SELVEVELDebtorNo As Integer = clsUniversal.CutDebtorNo(DatevOP.DebitorNo, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection)
         Dim IsWrong As Boolean = False
         Dim ErrorDescription As String = ""
         Dim WKZ As String = ""
@@ -999,7 +1001,7 @@ Partial Friend Class clsDatevTransformer
                     If _Datev.DatevSettings.MandateSettingsRow.UseDebtorExport Then
                         Dim CurrentSELVEVELDebtorsRows As List(Of dtsSELVEVELSession.tabSELVEVELDebtorsRow) = _
                            (From entry In _Session.DataSet.tabSELVEVELDebtors Where _
-                                           entry.KtoNr = clsUniversal.CutDebtorNo(DatevOP.DebitorNo, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection) _
+                                           entry.KtoNr = SELVEVELDebtorNo _
                                         AndAlso entry.SELVEVELObligoNr <> 0 _
                                                         Select entry).ToList
 
@@ -1034,7 +1036,7 @@ Partial Friend Class clsDatevTransformer
                     IsWrong = True
                     DatevOP.IsValid = False
                     Me.SetInvalid(DatevOP, -1, "Debitor mit Obligo für Obligo-Nr." & DatevOP.SELVEVELObligoNr.ToString & " fehlt.", True)
-                ElseIf view.Cast(Of DataRowView).Any(Function(v) CType(v.Row, dtsSELVEVELSession.tabSELVEVELDebtorsRow).KtoNr = clsUniversal.CutDebtorNo(DatevOP.DebitorNo, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection) AndAlso CType(v.Row, dtsSELVEVELSession.tabSELVEVELDebtorsRow).LastExportDate = Nothing) Then
+                ElseIf view.Cast(Of DataRowView).Select(Function(v) CType(v.Row, dtsSELVEVELSession.tabSELVEVELDebtorsRow)).Any(Function(row) row.KtoNr = SELVEVELDebtorNo AndAlso row.LastExportDate = Nothing) Then
                     IsWrong = True
                     DatevOP.IsValid = False
                     Me.SetInvalid(DatevOP, -1, "Für die Debitoren-Nr. " & DatevOP.DebitorNo.ToString & " (Obligo " & DatevOP.SELVEVELObligoNr.ToString & ") wurden die Stammdaten noch nicht an SELVEVEL übermittelt.", True)
@@ -1867,13 +1869,13 @@ Partial Friend Class clsDatevTransformer
 
         If DeleteDebitorsProcessIsOK Then
             ' Aus dem Datev-Bestand werden alle Debitoren herausgefiltert, die bereits in die SELVEVEL-Debitoren-Datenbank gespiegelt wurden
+            Dim DatevDebtorsByCutKtoNr As ILookup(Of Integer, dtsSELVEVELSession.tabDatevDebtorsRow) = _Session.DataSet.tabDatevDebtors.ToLookup(Function(row) clsUniversal.CutDebtorNo(row.KtoNr, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection))
             For Each CurrentKtoNrInSELVEVELDebtorsList As Integer In KtoNrsInSELVEVELDebtorsList
                 Try
-                    ' The lookup gives an empty array for a missing account. Indexing it throws
-                    ' IndexOutOfRangeException, which is caught to mean the account is not in
-                    ' Datev.
-                    Dim FoundSELVEVELDebtor As dtsSELVEVELSession.tabDatevDebtorsRow = _
-                    CType(_Session.DataSet.tabDatevDebtors.Where(Function(row) clsUniversal.CutDebtorNo(row.KtoNr, _Datev.DatevSettings.MandateSettingsRow.DebtorNoCutDirection) = CurrentKtoNrInSELVEVELDebtorsList).ToArray()(0), dtsSELVEVELSession.tabDatevDebtorsRow)
+                    ' The lookup holds no row for a missing account. Indexing the empty array
+                    ' throws IndexOutOfRangeException, which is caught to mean the account is not
+                    ' in Datev.
+                    Dim FoundSELVEVELDebtor As dtsSELVEVELSession.tabDatevDebtorsRow = DatevDebtorsByCutKtoNr(CurrentKtoNrInSELVEVELDebtorsList).ToArray()(0)
                 Catch ex As Exception When TypeOf ex Is System.IndexOutOfRangeException
                     ' Wenn keiner gefunden wird - in die zu löschende Liste aufnehmen
                     KtoNrsToRemoveList.Add(CurrentKtoNrInSELVEVELDebtorsList)
