@@ -30,7 +30,8 @@ Friend Class frmGeneralSettings
     ' Never blinking keeps the error icon steady (a blink rate of 0 throws on Mono).
     _ErrorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink
 
-    DialogResult = DialogResult.OK
+    ' Only OK sets OK; Mono keeps this value when the close box is used.
+    DialogResult = DialogResult.Cancel
 
     SetDataBindings()
 
@@ -138,6 +139,13 @@ Friend Class frmGeneralSettings
     DialogResult = DialogResult.Cancel
 
     Close()
+
+  End Sub
+
+  Private Sub frmGeneralSettings_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+
+    ' Closed without OK, also by the close box: the edits made here are undone as with Abbrechen.
+    If DialogResult <> DialogResult.OK Then _GeneralSettings.GeneralSettingsRow.RejectChanges()
 
   End Sub
 

@@ -149,7 +149,7 @@ Public Class MainTests
     End Sub
 
     <Fact>
-    Public Sub GeneralSettingsStayOpenForAWrongValueAndCancelSavesNothing()
+    Public Sub GeneralSettingsStayOpenForAWrongValueAndCancelOrCloseBoxSavesNothing()
         Using env As New TestEnvironment()
             Using Main As New TestMain With {.ShowsDialogs = True}, Answerer As New Timer With {.Interval = 300}
                 Main.Converter = env.NewConverter()
@@ -177,6 +177,23 @@ Public Class MainTests
                 Main.GeneralSettings()
                 Assert.True(KeptOpen)
                 Assert.Equal(736, dekodiUniversal.Messenger.LastMessageID)
+                Assert.Equal(0, Main.Converter.GeneralSettings.GeneralSettingsRow.ProxyPort)
+                Assert.Equal(Saved, File.ReadAllText(BaseFile))
+
+                ' A value written to the settings, then the close box: the edit is undone too.
+                Using Closer As New Timer With {.Interval = 300}
+                    AddHandler Closer.Tick,
+                        Sub()
+                            Dim Dialog As frmGeneralSettings = Application.OpenForms.OfType(Of frmGeneralSettings).FirstOrDefault()
+                            If Dialog Is Nothing Then Exit Sub
+                            Closer.Stop()
+                            Dialog.txtProxyPort.Text = "8080"
+                            Dialog.ValidateChildren()
+                            Dialog.Close()
+                        End Sub
+                    Closer.Start()
+                    Main.GeneralSettings()
+                End Using
                 Assert.Equal(0, Main.Converter.GeneralSettings.GeneralSettingsRow.ProxyPort)
                 Assert.Equal(Saved, File.ReadAllText(BaseFile))
                 Main.CloseProgram()
